@@ -1,0 +1,293 @@
+Option Explicit On 
+Option Strict On 
+
+Imports System
+Imports System.Drawing
+Imports System.Drawing.Printing
+Imports System.Runtime.InteropServices
+Imports System.ComponentModel
+Imports System.Windows.Forms
+
+Namespace Brarevia.NetPrint
+    Partial Public Class PrintPreview
+        Inherits System.Windows.Forms.UserControl
+
+#Region "Main member variables"
+
+#End Region
+
+#Region "Form Designer Code"
+#End Region
+
+        ''' <summary>
+        ''' Keeps the preview filling the client area below the toolbar. Any exception is swallowed,
+        ''' so a resize that fails, for example while the child controls are still Nothing, changes
+        ''' nothing further.
+        ''' </summary>
+        Private Sub ResizePreviewControl(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+#Region "ResizePreviewControl"
+            Try
+                With PreviewControl
+                    .Left = Me.ClientRectangle.Left
+                    .Top = Me.ClientRectangle.Top + MainToolStrip.Height
+                    .Width = Me.ClientRectangle.Width
+                    .Height = Me.ClientRectangle.Height - MainToolStrip.Height
+                End With
+            Catch
+            End Try
+#End Region
+        End Sub
+
+        ''' <summary>
+        ''' Recomputes the page count and the usable area sizes for the current content and page
+        ''' settings, then sets the printer page range.
+        ''' </summary>
+        Private Sub ComputePages()
+#Region "ComputePages"
+            ' (re)-calculates the number of pages for all possible situations (based on rtb, grd, etc.)
+
+            Dim rtbGrWi As Integer = 1
+            Dim rtbGrHe As Integer = 1
+            Dim columns As Integer = 0
+            Dim rows As Integer = 0
+            Dim r As Integer = 0
+            Dim c As Integer = 0
+            Dim grGr As Graphics = Nothing
+            Dim tmpPPE As PrintPageEventArgs = Nothing
+            Dim bounds_ As Rectangle = Nothing
+            Try
+                ' Reset because the rich text loop counts upward from zero.
+                _pageCount = 0
+
+                ' First of all determine the visible content size according to the Margins and headings
+                grGr = Document.PrinterSettings.CreateMeasurementGraphics(True)
+                With Document.DefaultPageSettings
+                    _fallbackColumnWidth = .Bounds.Width - .Margins.Left - .Margins.Right
+                    ' Starts as the usable height inside the top and bottom margins and is reduced
+                    ' below; e.g. 1100 high with margins of 100 gives 900.
+                    _pageNumberSpacing = .Bounds.Height - .Margins.Top - .Margins.Bottom
+                End With
+                _captionHeight = CInt(grGr.MeasureString(_captionText, _captionFont).Height)
+                _footerHeight2 = CInt(grGr.MeasureString(_footerText2, _headerFont).Height)
+                _footerHeight = CInt(grGr.MeasureString(_footerText, _pageNumberFont).Height)
+
+                _extraSpacing = GetHeaderHeight()
+                _itemCount = GetColumnCount()
+                _columnOffset = GetRowCount()
+
+                ' Shrink the height by the caption line
+                _pageNumberSpacing -= _captionHeight
+                _pageNumberSpacing -= _footerHeight2
+
+                ' The third text line only takes space when _autoZoom is set.
+                If _autoZoom Then
+                    _pageNumberSpacing -= _footerHeight
+                End If
+
+                ' Example: 900 minus caption 20, second footer 15, header 30 and the fixed 20
+                ' leaves 815 for rows.
+                _pageNumberSpacing = _pageNumberSpacing - _extraSpacing - 20
+
+                If TypeOf _contentControl Is RichTextBox Then
+
+                    bounds_ = New Rectangle
+                    With Document.DefaultPageSettings
+                        bounds_.X = (.Bounds.X) + .Margins.Left
+                        bounds_.Y = (.Bounds.Y) + .Margins.Top
+                        bounds_.Y += _captionHeight
+                        bounds_.Width = (.Bounds.Width) - (.Margins.Left + .Margins.Right)
+                        bounds_.Height = (.Bounds.Height) - (.Margins.Top + .Margins.Bottom)
+                        bounds_.Height -= _footerHeight2 + _captionHeight
+                    End With
+
+                    tmpPPE = New PrintPageEventArgs(grGr, bounds_, Document.DefaultPageSettings.Bounds, Document.DefaultPageSettings)
+
+                    ' Let's recalculate the number of pages
+                    r = 0
+                    ' Runs at least once, so empty text still counts as one page. r receives the
+                    ' position returned for the page and is copied to _currentCharPosition, which
+                    ' sets where the next page starts.
+                    Do
+                        PrintRichTextPage(tmpPPE, False, r)
+                        _pageCount += 1
+                        _currentCharPosition = r
+                    Loop While r < _characterCount
+
+                Else
+                    If TypeOf _contentControl Is DataGrid Or TypeOf _contentControl Is DataGridView Or TypeOf _contentControl Is ListView _
+                                 Or TypeOf _contentControl Is ListBox Or TypeOf _contentControl Is CheckedListBox Or TypeOf _contentControl Is TreeView Then
+
+                        ' 1. Get count of columns per page
+                        columns = 0
+                        For r = 0 To _itemCount - 1
+                            If IsColumnVisible(r) Then
+                                ' Get width of each column, accumulate total width
+                                columns += GetColumnWidth(r)
+                                ' If overflow, increase rtbGrWi 
+                                If columns > _fallbackColumnWidth Then
+                                    rtbGrWi += 1
+                                    columns = 0
+                                End If
+                            End If
+                        Next
+
+                        ' 2. Get count of rows per page
+                        rows = 0
+                        For r = 0 To _columnOffset - 1
+                            If IsRowShown(r) Then
+                                rows += GetRowHeight(r)
+                                ' If overflow, increase rtbGrHe 
+                                If rows > _pageNumberSpacing Then
+                                    rtbGrHe += 1
+                                    rows = 0
+                                    ' Stepping back makes Next revisit the overflowing row, so it
+                                    ' is counted again on the new page. Example: usable height
+                                    ' 100, rows of 40: 40, 80, then 120 overflows, the row is
+                                    ' redone and the new page starts at 40.
+                                    r -= 1
+                                End If
+                            End If
+                        Next
+
+                    ElseIf TypeOf _contentControl Is Image Then
+                        ' For images the two counts are used directly as pages across and down.
+                        rtbGrWi = _itemCount
+                        rtbGrHe = _columnOffset
+                    End If
+
+                    ' The total number of pages is columns * rows
+                    _pageCount = rtbGrWi * rtbGrHe
+                End If
+
+                ' Keeps the printer dialog range equal to the computed count.
+                With Document.PrinterSettings
+                    .MinimumPage = 1
+                    .MaximumPage = _pageCount
+                    .FromPage = 1
+                    .ToPage = _pageCount
+                End With
+
+            Finally
+                If Not (tmpPPE Is Nothing) Then
+                    tmpPPE = Nothing
+                End If
+                If Not (grGr Is Nothing) Then
+                    grGr.Dispose()
+                    grGr = Nothing
+                End If
+            End Try
+#End Region
+        End Sub
+
+        Private Sub ReleaseResources()
+            ' Clears the content object and the fonts
+
+#Region "ReleaseResources"
+            ' Only the references are cleared; nothing is disposed here.
+            If Not (_contentControl Is Nothing) Then
+                _contentControl = Nothing
+            End If
+            If Not (_headerFont Is Nothing) Then
+                _headerFont = Nothing
+            End If
+            If Not (_captionFont Is Nothing) Then
+                _captionFont = Nothing
+            End If
+            If Not (_pageNumberFont Is Nothing) Then
+                _pageNumberFont = Nothing
+            End If
+#End Region
+        End Sub
+
+        Private Sub LocalizeToolStrip()
+#Region "LocalizeToolStrip"
+            ' Layout is suspended so the many text changes cause a single layout pass.
+            Me.SuspendLayout()
+            ' Each lookup passes the current text as its fallback.
+            PrintButton.ToolTipText = GetTextOverride(PreviewTextEnum.plePrint, PrintButton.ToolTipText)
+            CloseButton2.ToolTipText = GetTextOverride(PreviewTextEnum.plePage, CloseButton2.ToolTipText)
+            PageSetupButton.ToolTipText = GetTextOverride(PreviewTextEnum.pleZoomPrevious, PageSetupButton.ToolTipText)
+            PrintPreviewButton.ToolTipText = GetTextOverride(PreviewTextEnum.pleZoomNext, PrintPreviewButton.ToolTipText)
+            CloseButton.ToolTipText = GetTextOverride(PreviewTextEnum.pleOnePage, CloseButton.ToolTipText)
+            MultiplePagesButton.ToolTipText = GetTextOverride(PreviewTextEnum.pleMultiplePages, MultiplePagesButton.ToolTipText)
+            ' Text and tooltip of a menu item use the same key, so both get the same override.
+            FileMenuItem.Text = GetTextOverride(PreviewTextEnum.pleTwoPages, FileMenuItem.Text)
+            FileMenuItem.ToolTipText = GetTextOverride(PreviewTextEnum.pleTwoPages, FileMenuItem.ToolTipText)
+            PrintMenuItem.Text = GetTextOverride(PreviewTextEnum.pleThreePages, PrintMenuItem.Text)
+            PrintMenuItem.ToolTipText = GetTextOverride(PreviewTextEnum.pleThreePages, PrintMenuItem.ToolTipText)
+            FourPagesMenuItem.Text = GetTextOverride(PreviewTextEnum.pleFourPages, FourPagesMenuItem.Text)
+            FourPagesMenuItem.ToolTipText = GetTextOverride(PreviewTextEnum.pleFourPages, FourPagesMenuItem.ToolTipText)
+            CloseMenuItem.Text = GetTextOverride(PreviewTextEnum.pleSixPages, CloseMenuItem.Text)
+            CloseMenuItem.ToolTipText = GetTextOverride(PreviewTextEnum.pleSixPages, CloseMenuItem.ToolTipText)
+            FirstPageButton.ToolTipText = GetTextOverride(PreviewTextEnum.pleFirstPage, FirstPageButton.ToolTipText)
+            PageSetupToolStripButton.ToolTipText = GetTextOverride(PreviewTextEnum.plePreviousPage, PageSetupToolStripButton.ToolTipText)
+            NextPageButton.ToolTipText = GetTextOverride(PreviewTextEnum.pleNextPage, NextPageButton.ToolTipText)
+            LastPageButton.ToolTipText = GetTextOverride(PreviewTextEnum.pleLastPage, LastPageButton.ToolTipText)
+            PageLabel.Text = GetTextOverride(PreviewTextEnum.plePagesText, PageLabel.Text)
+            PageLabel.Tag = GetTextOverride(PreviewTextEnum.plePagesText, CStr(PageLabel.Tag))
+            Me.ResumeLayout()
+#End Region
+        End Sub
+
+        ''' <summary>
+        ''' Sends the range message for one rich text page starting at _currentCharPosition;
+        ''' renderPage adds a second message. charPosition returns where the next page begins.
+        ''' </summary>
+        Private Sub PrintRichTextPage(ByVal e As PrintPageEventArgs, ByVal renderPage As Boolean, ByRef charPosition As Integer)
+#Region "PrintRichTextPage"
+            ' The device context is released in Finally; while it is held the Graphics object
+            ' cannot be used for other drawing.
+            Dim hdc As IntPtr = e.Graphics.GetHdc()
+            Try
+                Dim range As CharRange
+                Dim fmtRange As FormatRange
+                Dim hdcRef, rtbRef As HandleRef
+                Dim rtbHandle As IntPtr
+                Dim result As Integer = 0
+                ' Refreshed on every call, so the end of the range follows the current text
+                ' length.
+                _characterCount = CType(_contentControl, RichTextBox).Text.Length
+                range = New CharRange
+                ' Width and Height carry the start and end character positions of the range.
+                range.Width = _currentCharPosition
+                range.Height = _characterCount
+                Dim marginRect As NativeRect
+                marginRect = New NativeRect
+                ' Bounds are in hundredths of an inch and the native structure takes twips: 100
+                ' becomes 100 / 100 * 1440 = 1440.
+                marginRect.Left = CInt(e.MarginBounds.Left / 100.0F * 1440.0F)
+                marginRect.Top = CInt(e.MarginBounds.Top / 100.0F * 1440.0F)
+                marginRect.Right = CInt(e.MarginBounds.Right / 100.0F * 1440.0F)
+                marginRect.Bottom = CInt(e.MarginBounds.Bottom / 100.0F * 1440.0F)
+                Dim pageRect As NativeRect
+                pageRect = New NativeRect
+                pageRect.Left = CInt(e.PageBounds.Left / 100.0F * 1440.0F)
+                pageRect.Top = CInt(e.PageBounds.Top / 100.0F * 1440.0F)
+                pageRect.Right = CInt(e.PageBounds.Right / 100.0F * 1440.0F)
+                pageRect.Bottom = CInt(e.PageBounds.Bottom / 100.0F * 1440.0F)
+                rtbHandle = CType(_contentControl, RichTextBox).Handle
+                rtbRef = New HandleRef(CType(_contentControl, RichTextBox), rtbHandle)
+                hdcRef = New HandleRef(e.Graphics, hdc)
+                fmtRange = New FormatRange
+                ' The same device context fills both handle fields.
+                fmtRange.DeviceHandle = hdc
+                fmtRange.DriverHandle = hdc
+                fmtRange.PaperSize = range
+                fmtRange.Margins = marginRect
+                fmtRange.HardMargins = pageRect
+                ' The reply becomes the caller's start position for the next page.
+                charPosition = SendMessage(rtbRef, FormatRangeMessage, 0, fmtRange)
+                If renderPage Then
+                    result = SendMessage(rtbRef, FormatMeasureMessage, 0, fmtRange.Margins)
+                End If
+                ' Sent after every call, including calls without rendering, and carries no
+                ' structure.
+                result = SendMessage(rtbRef, FormatRangeMessage, 0, IntPtr.Zero)
+            Finally
+                e.Graphics.ReleaseHdc(hdc)
+            End Try
+#End Region
+        End Sub
+
+    End Class
+End Namespace

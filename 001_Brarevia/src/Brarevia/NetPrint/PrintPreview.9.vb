@@ -1,0 +1,794 @@
+Option Strict On
+
+Namespace Brarevia.NetPrint
+
+Partial Public Class PrintPreview
+    Inherits System.Windows.Forms.UserControl
+
+#Region "Event Methods"
+
+    ''' <summary>
+    ''' Renders one page per PrintPage call and sets HasMorePages. Position is kept between calls in
+    ''' _headerPadding (the next display column) and _footerPadding (the next row). Pages therefore
+    ''' go by column band: every column for one block of rows, then the next rows from column zero.
+    ''' Each column is filled top to bottom before the next column to its right.
+    ''' </summary>
+    Private Sub RenderPage(ByVal ev As System.Drawing.Printing.PrintPageEventArgs)
+
+        Dim blnMoreColumns As Boolean = False
+        Dim blnMoreRows As Boolean = False
+        Dim PagHeight As Integer = 0
+        Dim colIndex As Integer = 0
+        Dim nodeLevel As Integer = 0
+        Dim fltHeight As Single = 0
+        Dim fltImageRatio As Single = 0
+        Dim fltWidth As Single = 0
+        Dim treeIndent As Integer = 0
+        ' These hold the page's first display column and first row. The header pass moves
+        ' _headerPadding and each body column moves _footerPadding, and both are reset to these
+        ' values.
+        Dim startcol As Integer = _headerPadding
+        Dim ystart As Integer = _footerPadding
+        Dim lineEndX As Integer = 0
+        Dim gdiCheckBoxState As System.Windows.Forms.ButtonState = ButtonState.Flat
+        Dim PagWidth As Integer = 0
+        Dim lastNode As Integer = 0
+        Dim gdiRect As System.Drawing.Rectangle = New Rectangle
+        Dim gdiCellBrush As System.Drawing.SolidBrush = New SolidBrush(Color.Black)
+        Dim gdiHeaderBrush As System.Drawing.SolidBrush = New SolidBrush(Color.Black)
+        Dim strFormat As StringFormat = Nothing
+        Dim imagCell As Image = Nothing
+        Dim gdiGridPen As Pen = Nothing
+        Dim gdiCellRect As System.Drawing.Rectangle = New Rectangle
+        Dim gdiOldClip As Region = Nothing
+        Dim cellCheckVal As Object = Nothing
+        Dim fltCellImageRatio As Single = 0
+        Dim textWidth As Integer = 0
+        Dim PrintUnitX As Integer = 0
+        Dim TempX As Integer = 0
+        Dim textStartX As Integer = 0
+        Dim rootLineX As Integer = 0
+        Dim PrintUnitY As Integer = 0
+        Dim TempY As Integer = 0
+        Dim lineEndY As Integer = 0
+
+        Try
+            Dim blnFirstColumn As Boolean
+            Dim blnFirstRow As Boolean
+            Dim colType As ButtonKind
+
+            PrintUnitX = ev.MarginBounds.Left        ' X starting printing position for this page
+            PrintUnitY = ev.MarginBounds.Top        ' Y starting printing position for this page
+            PagWidth = ev.MarginBounds.Width    ' width of useble area
+            PagHeight = ev.MarginBounds.Height  ' height of useble area
+
+            ' One-unit pen in the grid line colour, shared by headers and cells.
+            gdiGridPen = New Pen(GetGridLineColor(), 1)
+            gdiCellRect = New Rectangle(PrintUnitX, PrintUnitY, PagWidth, PagHeight)
+            ' GenericTypographic measures without the extra padding of the default format. The
+            ' alignment and flags set here are overwritten for each band and again for each header
+            ' and cell.
+            strFormat = New StringFormat(StringFormat.GenericTypographic)
+            With strFormat
+                .Alignment = StringAlignment.Near
+                .LineAlignment = StringAlignment.Center
+                .FormatFlags = StringFormatFlags.NoWrap
+                .Trimming = StringTrimming.EllipsisCharacter
+            End With
+
+            ' Any header we should print ?
+            If _captionText IsNot "" Then
+                PagHeight -= _captionHeight
+            End If
+            If _footerText2 IsNot "" Then
+                PagHeight -= _footerHeight2
+            End If
+            If _autoZoom Then
+                PagHeight -= _footerHeight
+            End If
+            PagHeight = PagHeight - _extraSpacing - 20
+
+            ' The page number is printed only when _autoZoom is set; this block handles the three
+            ' top positions.
+            If _autoZoom AndAlso (_pageNumberPosition = PageNumberPositionEnum.pnpTopLeft OrElse _
+                _pageNumberPosition = PageNumberPositionEnum.pnpTopCenter OrElse _pageNumberPosition = PageNumberPositionEnum.pnpTopRight) Then
+                Select Case _pageNumberPosition
+                    Case PageNumberPositionEnum.pnpTopLeft
+                        strFormat.Alignment = StringAlignment.Near
+                        strFormat.LineAlignment = StringAlignment.Near
+                    Case PageNumberPositionEnum.pnpTopCenter
+                        strFormat.Alignment = StringAlignment.Center
+                        strFormat.LineAlignment = StringAlignment.Near
+                    Case PageNumberPositionEnum.pnpTopRight
+                        strFormat.Alignment = StringAlignment.Far
+                        strFormat.LineAlignment = StringAlignment.Near
+                End Select
+                ev.Graphics.DrawString(ResolvePageText(_currentPageNumber, _pageCount), _
+                    _pageNumberFont, New SolidBrush(_pageNumberColor), gdiCellRect, strFormat)
+                ' A top band moves the remaining area down. The bottom bands below only shrink its
+                ' height, because they are drawn against the bottom edge with LineAlignment Far.
+                ' The bottom page number is drawn first, so the second footer text sits above it.
+                gdiCellRect.Y += (_footerHeight)
+                gdiCellRect.Height -= (_footerHeight)
+            End If
+            If _captionText IsNot "" Then
+                Select Case _footerPosition
+                    Case HeaderFooterPositionEnum.hfpLeft
+                        strFormat.Alignment = StringAlignment.Near
+                        strFormat.LineAlignment = StringAlignment.Near
+                    Case HeaderFooterPositionEnum.hfpCenter
+                        strFormat.Alignment = StringAlignment.Center
+                        strFormat.LineAlignment = StringAlignment.Near
+                    Case HeaderFooterPositionEnum.hfpRight
+                        strFormat.Alignment = StringAlignment.Far
+                        strFormat.LineAlignment = StringAlignment.Near
+                End Select
+                ev.Graphics.DrawString(ResolveFooterText(), _captionFont, _
+                    New SolidBrush(_footerColor2), gdiCellRect, strFormat)
+                gdiCellRect.Y += (_captionHeight)
+                gdiCellRect.Height -= (_captionHeight)
+            End If
+            If _autoZoom AndAlso (_pageNumberPosition = PageNumberPositionEnum.pnpBottomLeft OrElse _
+                _pageNumberPosition = PageNumberPositionEnum.pnpBottomCenter OrElse _
+                _pageNumberPosition = PageNumberPositionEnum.pnpBottomRight) Then
+                Select Case _pageNumberPosition
+                    Case PageNumberPositionEnum.pnpBottomLeft
+                        strFormat.Alignment = StringAlignment.Near
+                        strFormat.LineAlignment = StringAlignment.Far
+                    Case PageNumberPositionEnum.pnpBottomCenter
+                        strFormat.Alignment = StringAlignment.Center
+                        strFormat.LineAlignment = StringAlignment.Far
+                    Case PageNumberPositionEnum.pnpBottomRight
+                        strFormat.Alignment = StringAlignment.Far
+                        strFormat.LineAlignment = StringAlignment.Far
+                End Select
+                ev.Graphics.DrawString(ResolvePageText(_currentPageNumber, _pageCount), _
+                    _pageNumberFont, New SolidBrush(_pageNumberColor), _
+                    gdiCellRect, strFormat)
+                gdiCellRect.Height -= (_footerHeight)
+            End If
+            If _footerText2 IsNot "" Then
+                Select Case _footerPosition2
+                    Case HeaderFooterPositionEnum.hfpLeft
+                        strFormat.Alignment = StringAlignment.Near
+                        strFormat.LineAlignment = StringAlignment.Far
+                    Case HeaderFooterPositionEnum.hfpCenter
+                        strFormat.Alignment = StringAlignment.Center
+                        strFormat.LineAlignment = StringAlignment.Far
+                    Case HeaderFooterPositionEnum.hfpRight
+                        strFormat.Alignment = StringAlignment.Far
+                        strFormat.LineAlignment = StringAlignment.Far
+                End Select
+                ev.Graphics.DrawString(ResolveHeaderText(), _headerFont, _
+                   New SolidBrush(_footerColor), gdiCellRect, strFormat)
+                gdiCellRect.Height -= (_footerHeight2)
+            End If
+
+            ' Leave a 10-unit gap below the top bands. PagHeight becomes the height the bands
+            ' left, less 20 units at the bottom. Header cells are drawn with height _extraSpacing.
+            gdiCellRect.Y += (10)
+            PrintUnitY = gdiCellRect.Top
+            PagHeight = gdiCellRect.Height - 20
+            gdiCellRect.Height = _extraSpacing
+
+            ' column headers
+            If IsHeaderVisible() Then
+                ' Set the first column's width so the loop test below can check that it fits.
+                If _headerPadding < _itemCount Then
+                    colIndex = GetColumnIndexByDisplay(_headerPadding)
+                    If IsColumnVisible(colIndex) Then
+                        gdiCellRect.Width = GetColumnWidth(colIndex)
+                    Else
+                        gdiCellRect.Width = 0
+                    End If
+                End If
+                ' A column is taken while its right edge stays within the margin width. Example:
+                ' left margin 100, width 600, columns 250, 250 and 200. After two columns X is
+                ' 600, and 600 + 200 - 100 = 700 > 600, so the third column waits for the next
+                ' page. Hidden columns have width 0 and never end the loop.
+                While gdiCellRect.X + gdiCellRect.Width - PrintUnitX <= PagWidth AndAlso _headerPadding < _itemCount
+                    gdiCellRect.Y = PrintUnitY
+                    colIndex = GetColumnIndexByDisplay(_headerPadding)
+                    If IsColumnVisible(colIndex) Then
+                        ' Header wrapping and alignment come from the column.
+                        strFormat.FormatFlags = GetTextWrapFlags(colIndex)
+                        ApplyAlignment(GetColumnAlignment(colIndex), strFormat)
+                        gdiHeaderBrush.Color = GetHeaderBackColor(colIndex)
+                        ev.Graphics.FillRectangle(gdiHeaderBrush, gdiCellRect)
+                        ev.Graphics.DrawRectangle(gdiGridPen, gdiCellRect.X, gdiCellRect.Top, gdiCellRect.Width, gdiCellRect.Height)
+                        gdiHeaderBrush.Color = GetHeaderForeColor(colIndex)
+                        ' Inset the text 2 units on each side so it does not touch the grid lines.
+                        ' The inset is undone before X moves on by the full column width.
+                        gdiCellRect.X += 2
+                        gdiCellRect.Width -= 4
+                        ev.Graphics.DrawString(GetColumnHeaderText(colIndex), GetHeaderFont(colIndex), gdiHeaderBrush, gdiCellRect, strFormat)
+                        gdiCellRect.X -= 2
+                        gdiCellRect.Width += 4
+                        gdiCellRect.X += GetColumnWidth(colIndex)
+                    End If
+                    _headerPadding += 1
+                    ' Look up the next column's width for the fit test; a hidden column counts as
+                    ' 0.
+                    If _headerPadding < _itemCount Then
+                        colIndex = GetColumnIndexByDisplay(_headerPadding)
+                        If IsColumnVisible(colIndex) Then
+                            gdiCellRect.Width = GetColumnWidth(colIndex)
+                        Else
+                            gdiCellRect.Width = 0
+                        End If
+                    End If
+                End While
+            End If
+
+            gdiCellRect.X = PrintUnitX   ' reset x to the left margin
+            blnFirstColumn = True
+            ' The header pass moved _headerPadding past the columns it drew. The body starts again
+            ' from the same first column so body cells line up under their headers.
+            _headerPadding = startcol
+            If _headerPadding < _itemCount Then
+                colIndex = GetColumnIndexByDisplay(_headerPadding)
+                If IsColumnVisible(colIndex) Then
+                    gdiCellRect.Width = GetColumnWidth(colIndex)
+                Else
+                    gdiCellRect.Width = 0
+                End If
+            End If
+
+            ' Same fit test as the header pass, so the body covers exactly the columns whose
+            ' headers were drawn.
+            While gdiCellRect.X + gdiCellRect.Width - PrintUnitX <= PagWidth AndAlso _headerPadding < _itemCount
+                If IsHeaderVisible() Then
+                    ' Rows start GetHeaderHeight below the top when headers are shown.
+                    gdiCellRect.Y = PrintUnitY + GetHeaderHeight()
+                Else
+                    gdiCellRect.Y = PrintUnitY
+                End If
+                colIndex = GetColumnIndexByDisplay(_headerPadding)
+                If IsColumnVisible(colIndex) Then
+                    blnFirstRow = True
+                    ' A row is printed while its bottom, measured from PrintUnitY, stays within
+                    ' PagHeight. Rows with IsRowShown false are consumed without moving Y.
+                    While _footerPadding < GetRowCount() AndAlso gdiCellRect.Y + GetRowHeight(_footerPadding) - PrintUnitY <= PagHeight
+                        If IsRowShown(_footerPadding) Then
+                            colIndex = GetColumnIndexByDisplay(_headerPadding)
+                            gdiCellRect.Height = GetRowHeight(_footerPadding)
+
+                            ' Draw the background of the cell
+                            gdiCellBrush.Color = GetCellBackColor(_footerPadding, colIndex)
+                            ev.Graphics.FillRectangle(gdiCellBrush, gdiCellRect)
+
+                            ' Solid2 draws each cell's full rectangle. Previewing draws the
+                            ' vertical edges of each cell, the top edge only on a column's first
+                            ' row, and a bottom line after the column's last row. Finished draws
+                            ' the horizontal edges, the left edge only in the page's first column,
+                            ' and the right edge after the cell is filled.
+                            Select Case GetGridBorder()
+                                Case GridBorder.Solid2
+                                    ev.Graphics.DrawRectangle(gdiGridPen, gdiCellRect)
+                                Case GridBorder.Previewing
+                                    ev.Graphics.DrawLine(gdiGridPen, gdiCellRect.X, gdiCellRect.Y, gdiCellRect.X, gdiCellRect.Y + gdiCellRect.Height)
+                                    ev.Graphics.DrawLine(gdiGridPen, gdiCellRect.X + gdiCellRect.Width, gdiCellRect.Y, gdiCellRect.X + gdiCellRect.Width, gdiCellRect.Y + gdiCellRect.Height)
+                                    If blnFirstRow Then
+                                        ev.Graphics.DrawLine(gdiGridPen, gdiCellRect.X, gdiCellRect.Y, gdiCellRect.X + gdiCellRect.Width, gdiCellRect.Y)
+                                        blnFirstRow = False
+                                    End If
+                                Case GridBorder.Finished
+                                    ev.Graphics.DrawLine(gdiGridPen, gdiCellRect.X, gdiCellRect.Y, gdiCellRect.X + gdiCellRect.Width, gdiCellRect.Y)
+                                    ev.Graphics.DrawLine(gdiGridPen, gdiCellRect.X, gdiCellRect.Y + gdiCellRect.Height, gdiCellRect.X + gdiCellRect.Width, gdiCellRect.Y + gdiCellRect.Height)
+                                    If blnFirstColumn Then
+                                        ev.Graphics.DrawLine(gdiGridPen, gdiCellRect.X, gdiCellRect.Y, gdiCellRect.X, gdiCellRect.Y + gdiCellRect.Height)
+                                    End If
+                            End Select
+
+                            ' Wrapping and alignment are set per cell, overriding the header
+                            ' settings.
+                            strFormat.FormatFlags = GetCellWrapFlags(_footerPadding, colIndex)
+                            ApplyAlignment(GetColumnAlignment(_footerPadding, colIndex), strFormat)
+                            gdiCellBrush.Color = GetCellForeColor(_footerPadding, colIndex)
+                            colType = GetColumnType(colIndex)
+
+                            Select Case colType
+                                Case ButtonKind.Close
+                                    ' tree column
+                                    nodeLevel = GetNodeLevel(_footerPadding)
+                                    treeIndent = GetTreeIndent()
+                                    lastNode = GetLastNodeOffset()
+                                    ' Width the node content needs: the text plus any check box
+                                    ' and image drawn before it, plus 1.
+                                    textWidth = CInt(ev.Graphics.MeasureString(GetCellText(_footerPadding, colIndex), GetCellFont(_footerPadding, colIndex)).Width) + 1
+                                    If IsCheckBoxColumn(colIndex) Then
+                                        textWidth += SystemInformation.MenuCheckSize.Width
+                                    End If
+                                    imagCell = GetCellImage(_footerPadding, colIndex)
+                                    If imagCell IsNot Nothing Then
+                                        textWidth += imagCell.Width
+                                    End If
+                                    ' Indent one step per level, plus one more step when root
+                                    ' lines are shown. Example: indent 16, level 2, root lines on:
+                                    ' the text starts 48 right of the cell edge. The root line
+                                    ' sits 8 in without an image list and at the cell edge with
+                                    ' one.
+                                    TempX = gdiCellRect.X
+                                    TempX += treeIndent * nodeLevel
+                                    If HasRootLines() Then
+                                        rootLineX = gdiCellRect.X
+                                        If Not HasImageList() Then
+                                            rootLineX += CInt(treeIndent / 2)
+                                        End If
+                                        TempX += treeIndent
+                                    End If
+                                    textStartX = TempX
+                                    ' _pageIndex persists across rows and pages and holds the
+                                    ' level at which deep nodes were shifted left. If the content
+                                    ' would pass the cell's right edge and such a shift is active,
+                                    ' indent relative to that level: level 5 with _pageIndex 3
+                                    ' gives two steps. Otherwise the shift is dropped.
+                                    If textStartX + textWidth > gdiCellRect.Right And _pageIndex > 0 Then
+                                        TempX = gdiCellRect.X
+                                        TempX += treeIndent * (nodeLevel - _pageIndex)
+                                        If HasRootLines() Then
+                                            rootLineX = gdiCellRect.X
+                                            If Not HasImageList() Then
+                                                rootLineX += CInt(treeIndent / 2)
+                                            End If
+                                            TempX += treeIndent
+                                        End If
+                                        textStartX = TempX
+                                    Else
+                                        _pageIndex = 0
+                                    End If
+                                    ' If it is still too wide, start at the cell's left edge and
+                                    ' record this level in _pageIndex, so the following rows are
+                                    ' shifted by the same amount.
+                                    If textStartX + textWidth > gdiCellRect.Right Then
+                                        _pageIndex = nodeLevel
+                                        TempX = gdiCellRect.X
+                                        If HasRootLines() Then
+                                            rootLineX = gdiCellRect.X
+                                            If Not HasImageList() Then
+                                                rootLineX += CInt(treeIndent / 2)
+                                            End If
+                                            TempX += treeIndent
+                                        End If
+                                        textStartX = TempX
+                                    End If
+                                    ' Step back from the text start to the connector position:
+                                    ' half an indent without an image list, a full indent with
+                                    ' one.
+                                    If nodeLevel > 0 Or HasRootLines() Then
+                                        If Not HasImageList() Then
+                                            TempX -= CInt(treeIndent / 2)
+                                        Else
+                                            TempX -= treeIndent
+                                        End If
+                                        ' The vertical root line is drawn only when no level shift
+                                        ' is active. Row 0 draws from the middle down and row
+                                        ' lastNode - 1 from the top to the middle. Rows in between
+                                        ' get the full height, and rows after lastNode - 1 get
+                                        ' none. Select Case takes the first match, so row 0 starts
+                                        ' the line even when it is also the last node. Each line
+                                        ' is drawn only when it stays inside the cell.
+                                        If HasRootLines() And _pageIndex = 0 Then
+                                            Select Case _footerPadding
+                                                Case 0
+                                                    TempY = CInt(gdiCellRect.Y + gdiCellRect.Height / 2)
+                                                    lineEndY = gdiCellRect.Y + gdiCellRect.Height
+                                                    If rootLineX <= gdiCellRect.Right Then
+                                                        If TempY <= gdiCellRect.Bottom Then
+                                                            If lineEndY <= gdiCellRect.Bottom Then
+                                                                ev.Graphics.DrawLine(Pens.DarkGray, rootLineX, TempY, rootLineX, lineEndY)
+                                                            End If
+                                                        End If
+                                                    End If
+                                                Case lastNode - 1
+                                                    TempY = gdiCellRect.Y
+                                                    lineEndY = CInt(gdiCellRect.Y + gdiCellRect.Height / 2)
+                                                    If rootLineX <= gdiCellRect.Right Then
+                                                        If TempY <= gdiCellRect.Bottom Then
+                                                            If lineEndY <= gdiCellRect.Bottom Then
+                                                                ev.Graphics.DrawLine(Pens.DarkGray, rootLineX, TempY, rootLineX, lineEndY)
+                                                            End If
+                                                        End If
+                                                    End If
+                                                Case Is < lastNode - 1
+                                                    TempY = gdiCellRect.Y
+                                                    lineEndY = gdiCellRect.Y + gdiCellRect.Height
+                                                    If rootLineX <= gdiCellRect.Right Then
+                                                        If TempY <= gdiCellRect.Bottom Then
+                                                            If lineEndY <= gdiCellRect.Bottom Then
+                                                                ev.Graphics.DrawLine(Pens.DarkGray, rootLineX, TempY, rootLineX, lineEndY)
+                                                            End If
+                                                        End If
+                                                    End If
+                                            End Select
+                                        End If
+                                        ' Draw a stub from the top of the row to its middle at the
+                                        ' connector position, for nodes deeper than the shift
+                                        ' level.
+                                        If nodeLevel - _pageIndex > 0 Then
+                                            If HasGridLines() Then
+                                                TempY = gdiCellRect.Y
+                                                lineEndY = CInt(gdiCellRect.Y + gdiCellRect.Height / 2)
+                                                If TempX <= gdiCellRect.Right AndAlso TempY <= gdiCellRect.Bottom AndAlso lineEndY <= gdiCellRect.Bottom Then
+                                                    ev.Graphics.DrawLine(Pens.DarkGray, TempX, TempY, TempX, lineEndY)
+                                                End If
+                                            End If
+                                        End If
+                                        ' Horizontal connector to the text start. With an image
+                                        ' list the check box or image is centred on the text
+                                        ' start, so the line stops at that item's centre.
+                                        If HasGridLines() Then
+                                            TempY = CInt(gdiCellRect.Y + gdiCellRect.Height / 2)
+                                            lineEndY = TempY
+                                            lineEndX = textStartX
+                                            If HasImageList() Then
+                                                If IsCheckBoxColumn(colIndex) Then
+                                                    lineEndX -= CInt(SystemInformation.MenuCheckSize.Width / 2)
+                                                Else
+                                                    imagCell = GetCellImage(_footerPadding, colIndex)
+                                                    If imagCell IsNot Nothing Then
+                                                        lineEndX -= CInt(imagCell.Width / 2)
+                                                    End If
+                                                End If
+                                            End If
+                                            If lineEndX <= gdiCellRect.Right AndAlso TempY <= gdiCellRect.Bottom Then
+                                                If lineEndY <= gdiCellRect.Bottom Then
+                                                    ev.Graphics.DrawLine(Pens.DarkGray, TempX, TempY, lineEndX, lineEndY)
+                                                End If
+                                            End If
+                                        End If
+                                        ' The check box, image and text continue from the text
+                                        ' start.
+                                        TempX = textStartX
+                                    End If
+
+                                    If IsCheckBoxColumn(colIndex) Then
+                                        cellCheckVal = GetCellValue(_footerPadding, colIndex)
+                                        gdiCheckBoxState = ButtonState.Flat
+                                        ' Nothing and DBNull print as unchecked; any other value
+                                        ' goes through CBool.
+                                        If cellCheckVal IsNot Nothing Then
+                                            If Not IsDBNull(cellCheckVal) Then
+                                                If CBool(GetCellValue(_footerPadding, colIndex)) Then
+                                                    gdiCheckBoxState = ButtonState.Checked
+                                                End If
+                                            End If
+                                        End If
+                                        fltWidth = SystemInformation.MenuCheckSize.Width
+                                        fltHeight = SystemInformation.MenuCheckSize.Height
+                                        ' When half the box would pass the cell's right or bottom
+                                        ' edge, its size is cut to twice the remaining room. A box
+                                        ' with no room left is skipped.
+                                        If TempX + fltWidth / 2 > gdiCellRect.Right Then
+                                            fltWidth = (gdiCellRect.Right - TempX) * 2
+                                        End If
+                                        If TempY + fltHeight / 2 > gdiCellRect.Bottom Then
+                                            fltHeight = (gdiCellRect.Bottom - TempY) * 2
+                                        End If
+                                        If fltWidth > 0 And fltHeight > 0 Then
+                                            If HasImageList() Then
+                                                ' With an image list the box is centred on the text
+                                                ' start, where the connector ends.
+                                                TempX -= CInt(fltWidth / 2)
+                                            End If
+                                            TempY = gdiCellRect.Y + CInt(gdiCellRect.Height / 2 - fltHeight / 2)
+                                            ControlPaint.DrawCheckBox(ev.Graphics, TempX, TempY, CInt(fltWidth), _
+                                                CInt(fltHeight), gdiCheckBoxState)
+                                            ' Move on by the full check size plus a 3-unit gap,
+                                            ' even when the box was shrunk.
+                                            TempX += SystemInformation.MenuCheckSize.Width + 3
+                                        End If
+                                    End If
+
+                                    ' image of the node
+                                    imagCell = GetCellImage(_footerPadding, colIndex)
+                                    If imagCell IsNot Nothing Then
+                                        TempY = gdiCellRect.Y
+                                        fltWidth = imagCell.Width
+                                        ' Clipping shrinks the drawn size, so DrawImage scales the
+                                        ' image into the space that remains rather than cropping
+                                        ' it.
+                                        If TempX + fltWidth > gdiCellRect.Right Then
+                                            fltWidth = gdiCellRect.Right - TempX
+                                        End If
+                                        fltHeight = imagCell.Height
+                                        If TempY + fltHeight > gdiCellRect.Bottom Then
+                                            fltHeight = gdiCellRect.Bottom - TempY
+                                        End If
+                                        If fltWidth > 0 And fltHeight > 0 Then
+                                            ' Centre the image on the text start only if no check
+                                            ' box took that place.
+                                            If HasImageList() Then
+                                                If Not IsCheckBoxColumn(colIndex) Then
+                                                    TempX -= CInt(fltWidth / 2)
+                                                End If
+                                            End If
+                                            TempY = gdiCellRect.Y + CInt(gdiCellRect.Height / 2 - fltHeight / 2)
+                                            ev.Graphics.DrawImage(imagCell, CSng(TempX), CSng(TempY), fltWidth, fltHeight)
+                                            TempX += CInt(fltWidth) + 3
+                                        End If
+                                    End If
+                                    TempY = gdiCellRect.Y
+                                    ' The text fills from the current X to the cell's right edge.
+                                    gdiRect = New Rectangle(TempX, TempY, gdiCellRect.Right - TempX, gdiCellRect.Bottom - TempY)
+                                    ev.Graphics.DrawString(GetCellText(_footerPadding, colIndex), GetCellFont(_footerPadding, colIndex), gdiCellBrush, gdiRect, strFormat)
+
+                                ' Next centres the check box in the cell and draws nothing else.
+                                ' Last places the check box 3 units in from the left, followed by
+                                ' the image and the text.
+                                Case ButtonKind.Next, ButtonKind.Last
+                                    TempX = gdiCellRect.X
+                                    If IsCheckBoxColumn(colIndex) Then
+                                        cellCheckVal = GetCellValue(_footerPadding, colIndex)
+                                        gdiCheckBoxState = ButtonState.Flat
+                                        If cellCheckVal IsNot Nothing AndAlso Not IsDBNull(cellCheckVal) Then
+                                            If CBool(cellCheckVal) Then
+                                                gdiCheckBoxState = ButtonState.Checked
+                                            End If
+                                        End If
+                                        fltWidth = SystemInformation.MenuCheckSize.Width
+                                        fltHeight = SystemInformation.MenuCheckSize.Height
+                                        If colType = ButtonKind.Next Then
+                                            TempX = gdiCellRect.X + CInt(gdiCellRect.Width / 2 - fltWidth / 2)
+                                            TempY = gdiCellRect.Y + CInt(gdiCellRect.Height / 2 - fltHeight / 2)
+                                        Else
+                                            TempX += 3
+                                            TempY = gdiCellRect.Y + CInt(gdiCellRect.Height / 2 - fltHeight / 2)
+                                        End If
+                                        ControlPaint.DrawCheckBox(ev.Graphics, TempX, TempY, CInt(fltWidth), CInt(fltHeight), gdiCheckBoxState)
+                                        TempX = TempX + CInt(fltWidth) + 3
+                                    End If
+                                    If colType = ButtonKind.Last Then
+                                        imagCell = GetCellImage(_footerPadding, colIndex)
+                                        If imagCell IsNot Nothing Then
+                                            fltWidth = imagCell.Width
+                                            If TempX + fltWidth > gdiCellRect.Right Then
+                                                fltWidth = gdiCellRect.Right - TempX
+                                            End If
+                                            fltHeight = imagCell.Height
+                                            TempY = gdiCellRect.Y + CInt(gdiCellRect.Height / 2 - fltHeight / 2)
+                                            If TempY + fltHeight > gdiCellRect.Bottom Then
+                                                fltHeight = gdiCellRect.Bottom - TempY
+                                            End If
+                                            If fltWidth > 0 And fltHeight > 0 Then
+                                                ev.Graphics.DrawImage(imagCell, CSng(TempX), CSng(TempY), fltWidth, fltHeight)
+                                                TempX = TempX + CInt(fltWidth) + 3
+                                            End If
+                                        End If
+                                        gdiRect = New Rectangle(TempX, TempY, gdiCellRect.Right - TempX, gdiCellRect.Bottom - TempY)
+                                        ev.Graphics.DrawString(GetCellText(_footerPadding, colIndex), GetCellFont(_footerPadding, colIndex), gdiCellBrush, gdiRect, strFormat)
+                                    End If
+
+                                Case ButtonKind.ZoomOut
+                                    ' image column
+                                    imagCell = GetCellImage(_footerPadding, colIndex)
+                                    If imagCell IsNot Nothing Then
+                                        TempX = gdiCellRect.X
+                                        TempY = gdiCellRect.Y
+                                        ' The clip is saved because the Normal and None layouts
+                                        ' draw at natural size with the clip set to the cell,
+                                        ' which cuts off any overhang. The saved clip is restored
+                                        ' right after drawing.
+                                        gdiOldClip = ev.Graphics.Clip.Clone()
+                                        If GetImageLayout(_footerPadding, colIndex) = DisplayMode.Normal OrElse GetImageLayout(_footerPadding, colIndex) = DisplayMode.None Then
+                                            Select Case GetColumnAlignment(_footerPadding, colIndex)
+                                                Case CellAlignment.None
+                                                    TempX = gdiCellRect.X
+                                                    TempY = CInt(gdiCellRect.Y + gdiCellRect.Height / 2 - imagCell.Height / 2)
+                                                Case CellAlignment.OptionOne
+                                                    TempX = gdiCellRect.X
+                                                    TempY = gdiCellRect.Y
+                                                Case CellAlignment.OptionTwo
+                                                    TempX = CInt(gdiCellRect.X + gdiCellRect.Width / 2 - imagCell.Width / 2)
+                                                    TempY = gdiCellRect.Y
+                                                Case CellAlignment.OptionFour
+                                                    TempX = gdiCellRect.X + gdiCellRect.Width - imagCell.Width
+                                                    TempY = gdiCellRect.Y
+                                                Case CellAlignment.OptionSixteen
+                                                    TempX = gdiCellRect.X
+                                                    TempY = CInt(gdiCellRect.Y + gdiCellRect.Height / 2 - imagCell.Height / 2)
+                                                Case CellAlignment.OptionThirtyTwo
+                                                    TempX = CInt(gdiCellRect.X + gdiCellRect.Width / 2 - imagCell.Width / 2)
+                                                    TempY = CInt(gdiCellRect.Y + gdiCellRect.Height / 2 - imagCell.Height / 2)
+                                                Case CellAlignment.OptionFiveTwelve
+                                                    TempX = CInt(gdiCellRect.X + gdiCellRect.Width / 2 - imagCell.Width / 2)
+                                                    TempY = gdiCellRect.Y + gdiCellRect.Height - imagCell.Height
+                                                Case CellAlignment.OptionTenTwentyFour
+                                                    TempX = gdiCellRect.X + gdiCellRect.Width - imagCell.Width
+                                                    TempY = gdiCellRect.Y + gdiCellRect.Height - imagCell.Height
+                                                Case CellAlignment.OptionSixtyFour
+                                                    TempX = gdiCellRect.X + gdiCellRect.Width - imagCell.Width
+                                                    TempY = CInt(gdiCellRect.Y + gdiCellRect.Height / 2 - imagCell.Height / 2)
+                                                Case CellAlignment.OptionTwoFiftySix
+                                                    TempX = gdiCellRect.X
+                                                    TempY = gdiCellRect.Y + gdiCellRect.Height - imagCell.Height
+                                            End Select
+                                            ev.Graphics.Clip = New Region(gdiCellRect)
+                                            ev.Graphics.DrawImage(imagCell, TempX, TempY, imagCell.Width, imagCell.Height)
+                                            ev.Graphics.Clip = gdiOldClip
+                                        ElseIf GetImageLayout(_footerPadding, colIndex) = DisplayMode.FitToPage Then
+                                            ' FitToPage fills the cell and does not keep the
+                                            ' image's aspect ratio.
+                                            ev.Graphics.DrawImage(imagCell, gdiCellRect.Left, gdiCellRect.Top, gdiCellRect.Width, gdiCellRect.Height)
+                                        ElseIf GetImageLayout(_footerPadding, colIndex) = DisplayMode.Stretch Then
+                                            fltWidth = 0
+                                            fltHeight = 0
+                                            ' Stretch keeps the aspect ratio. Example: an image
+                                            ' 200 x 100 (ratio 0.5) in a 100 x 80 cell (ratio
+                                            ' 0.8). Since 0.5 < 0.8, it is drawn 100 wide and 50
+                                            ' high, then placed by the alignment.
+                                            fltImageRatio = CSng(imagCell.Height) / CSng(imagCell.Width)
+                                            fltCellImageRatio = CSng(gdiCellRect.Height) / CSng(gdiCellRect.Width)
+                                            If fltImageRatio < fltCellImageRatio Then
+                                                fltWidth = gdiCellRect.Width
+                                                fltHeight = fltWidth * fltImageRatio
+                                            Else
+                                                fltHeight = gdiCellRect.Height
+                                                fltWidth = fltHeight / fltImageRatio
+                                            End If
+                                            Select Case GetColumnAlignment(_footerPadding, colIndex)
+                                                Case CellAlignment.None
+                                                    TempX = gdiCellRect.X
+                                                    TempY = CInt(gdiCellRect.Y + gdiCellRect.Height / 2 - fltHeight / 2)
+                                                Case CellAlignment.OptionOne
+                                                    TempX = gdiCellRect.X
+                                                    TempY = gdiCellRect.Y
+                                                Case CellAlignment.OptionTwo
+                                                    TempX = CInt(gdiCellRect.X + gdiCellRect.Width / 2 - fltWidth / 2)
+                                                    TempY = gdiCellRect.Y
+                                                Case CellAlignment.OptionFour
+                                                    TempX = CInt(gdiCellRect.X + gdiCellRect.Width - fltWidth)
+                                                    TempY = gdiCellRect.Y
+                                                Case CellAlignment.OptionSixteen
+                                                    TempX = gdiCellRect.X
+                                                    TempY = CInt(gdiCellRect.Y + gdiCellRect.Height / 2 - fltHeight / 2)
+                                                Case CellAlignment.OptionThirtyTwo
+                                                    TempX = CInt(gdiCellRect.X + gdiCellRect.Width / 2 - fltWidth / 2)
+                                                    TempY = CInt(gdiCellRect.Y + gdiCellRect.Height / 2 - fltHeight / 2)
+                                                Case CellAlignment.OptionFiveTwelve
+                                                    TempX = CInt(gdiCellRect.X + gdiCellRect.Width / 2 - fltWidth / 2)
+                                                    TempY = CInt(gdiCellRect.Y + gdiCellRect.Height - fltHeight)
+                                                Case CellAlignment.OptionTenTwentyFour
+                                                    TempX = CInt(gdiCellRect.X + gdiCellRect.Width - fltWidth)
+                                                    TempY = CInt(gdiCellRect.Y + gdiCellRect.Height - fltHeight)
+                                                Case CellAlignment.OptionSixtyFour
+                                                    TempX = CInt(gdiCellRect.X + gdiCellRect.Width - fltWidth)
+                                                    TempY = CInt(gdiCellRect.Y + gdiCellRect.Height / 2 - fltHeight / 2)
+                                                Case CellAlignment.OptionTwoFiftySix
+                                                    TempX = gdiCellRect.X
+                                                    TempY = CInt(gdiCellRect.Y + gdiCellRect.Height - fltHeight)
+                                            End Select
+                                            ev.Graphics.DrawImage(imagCell, CSng(TempX), CSng(TempY), fltWidth, fltHeight)
+                                        End If
+                                    End If
+
+                                Case ButtonKind.Print
+                                    ' underlined text
+                                    gdiCellRect.X += 2
+                                    gdiCellRect.Width -= 4
+                                    ' A new underlined font is made for each cell and disposed by
+                                    ' Using after drawing.
+                                    Using underlineFont As Font = New Font(GetCellFont(_footerPadding, colIndex), FontStyle.Underline)
+                                        ev.Graphics.DrawString(GetCellText(_footerPadding, colIndex), underlineFont, gdiCellBrush, gdiCellRect, strFormat)
+                                    End Using
+                                    gdiCellRect.X -= 2
+                                    gdiCellRect.Width += 4
+
+                                Case Else
+                                    ' text column
+                                    gdiCellRect.X += 2
+                                    gdiCellRect.Width -= 4
+                                    ev.Graphics.DrawString(GetCellText(_footerPadding, colIndex), GetCellFont(_footerPadding, colIndex), gdiCellBrush, gdiCellRect, strFormat)
+                                    gdiCellRect.X -= 2
+                                    gdiCellRect.Width += 4
+                            End Select
+
+                            ' print right edge line if this is the last column on the page
+                            If GetGridBorder() = GridBorder.Finished Then
+                                If _headerPadding + 1 >= _itemCount Then
+                                    ev.Graphics.DrawLine(gdiGridPen, gdiCellRect.X + gdiCellRect.Width, gdiCellRect.Y, gdiCellRect.X + gdiCellRect.Width, gdiCellRect.Y + gdiCellRect.Height)
+                                Else
+                                    If gdiCellRect.X + GetColumnWidth(GetColumnIndexByDisplay(_headerPadding + 1)) + GetColumnWidth(GetColumnIndexByDisplay(_headerPadding + 1)) - PrintUnitX > Me.Width Then
+                                        ev.Graphics.DrawLine(gdiGridPen, gdiCellRect.X + gdiCellRect.Width, gdiCellRect.Y, gdiCellRect.X + gdiCellRect.Width, gdiCellRect.Y + gdiCellRect.Height)
+                                    End If
+                                End If
+                            End If
+                            ' Y moves down only for shown rows, so hidden rows take no space.
+                            gdiCellRect.Y += GetRowHeight(_footerPadding)
+                        End If
+                        _footerPadding += 1
+                        ' Close the column with a bottom line once the next row would not fit or
+                        ' the rows run out. The test uses the current cell's height, not the next
+                        ' row's.
+                        If GetGridBorder() = GridBorder.Previewing Then
+                            If gdiCellRect.Y + gdiCellRect.Height - PrintUnitY > PagHeight OrElse _footerPadding >= GetRowCount() Then
+                                ev.Graphics.DrawLine(gdiGridPen, gdiCellRect.X, gdiCellRect.Y, gdiCellRect.X + gdiCellRect.Width, gdiCellRect.Y)
+                            End If
+                        End If
+                    End While
+                    ' Move right by the width of the column just printed.
+                    colIndex = GetColumnIndexByDisplay(_headerPadding)
+                    gdiCellRect.X += GetColumnWidth(colIndex)
+                Else
+                    ' hidden column: only count the rows that fit
+                    While gdiCellRect.Y + gdiCellRect.Height - PrintUnitY <= PagHeight AndAlso _footerPadding < GetRowCount()
+                        If IsRowShown(_footerPadding) Then
+                            gdiCellRect.Height = GetRowHeight(_footerPadding)
+                            gdiCellRect.Y += GetRowHeight(_footerPadding)
+                        End If
+                        _footerPadding += 1
+                    End While
+                End If
+
+                _headerPadding += 1
+                ' Set the next column's width for the loop test; a hidden column counts as 0.
+                If _headerPadding < _itemCount Then
+                    colIndex = GetColumnIndexByDisplay(_headerPadding)
+                    If IsColumnVisible(colIndex) Then
+                        gdiCellRect.Width = GetColumnWidth(colIndex)
+                    Else
+                        gdiCellRect.Width = 0
+                    End If
+                End If
+                blnFirstColumn = False
+                ' Each further column on this page restarts at the page's first row. After the
+                ' last column nothing is set back, so _footerPadding keeps the row where that
+                ' column stopped and becomes the next page's starting row.
+                If _headerPadding < _itemCount Then
+                    _footerPadding = ystart
+                    blnMoreColumns = True
+                Else
+                    blnMoreColumns = False
+                End If
+            End While
+
+            ' check if we need to continue printing (more columns left, more rows left)
+            If _footerPadding >= GetRowCount() Then
+                blnMoreRows = False
+            Else
+                blnMoreRows = True
+                If Not blnMoreColumns Then
+                    _headerPadding = 0
+                End If
+            End If
+
+            ' Printing ends only when both the columns and the rows are used up.
+            If Not blnMoreColumns AndAlso Not blnMoreRows Then
+                ev.HasMorePages = False
+                Return
+            End If
+            ev.HasMorePages = True
+        Finally
+            ' The image reference is cleared, not disposed.
+            If imagCell IsNot Nothing Then
+                imagCell = Nothing
+            End If
+            ' Disposes the clip copy saved for image cells.
+            If gdiOldClip IsNot Nothing Then
+                gdiOldClip.Dispose()
+                gdiOldClip = Nothing
+            End If
+            If gdiGridPen IsNot Nothing Then
+                gdiGridPen.Dispose()
+                gdiGridPen = Nothing
+            End If
+            If gdiCellBrush IsNot Nothing Then
+                gdiCellBrush.Dispose()
+                gdiCellBrush = Nothing
+            End If
+            If gdiHeaderBrush IsNot Nothing Then
+                gdiHeaderBrush.Dispose()
+                gdiHeaderBrush = Nothing
+            End If
+            If strFormat IsNot Nothing Then
+                strFormat.Dispose()
+                strFormat = Nothing
+            End If
+        End Try
+    End Sub
+
+#End Region
+
+End Class
+
+End Namespace
