@@ -71,9 +71,9 @@ Namespace Brarevia.NetPrint
           area.Height -= (headerHeight + pageNumberTextHeight)
           defaultPageSettings = Nothing
 
-          ' This printer measurement Graphics is disposed in the Finally block together with the
-          ' screen one.
-          hdc = Me.Document.PrinterSettings.CreateMeasurementGraphics(Me.Document.DefaultPageSettings)
+          ' This second Graphics from picf is disposed in the Finally block together with the
+          ' first one.
+          hdc = picf.CreateGraphics()
           ' The event arguments are built by hand so PrintRichTextPage gets the same shape it
           ' receives from a real PrintPage event.
           e = New PrintPageEventArgs(hdc, area, Me.Document.DefaultPageSettings.Bounds, Me.Document.DefaultPageSettings)

@@ -466,7 +466,7 @@ End Enum
     ''' depends on the numbers 0 to 3, not on this order.
     ''' </summary>
     Private Enum GridBorder As Integer
-        Idle = 0
+        Solid2 = 0
         Finished = 3
         Printing = 1
         Previewing = 2

@@ -93,7 +93,7 @@ Partial Public Class PrintPreview
     End Sub
 
     ' One page by n pages view
-    Private Sub SetLayoutTwoByTwo(sender As Object, e As EventArgs) Handles TwoByTwoButton.Click
+    Private Sub SetLayoutTwoByTwo(sender As Object, e As EventArgs) Handles FourPagesMenuItem.Click
         PreviewControl.Rows = 2
         PreviewControl.Columns = 2
         PreviewControl.Focus()
@@ -119,13 +119,13 @@ Partial Public Class PrintPreview
 
 
     ' One page view
-    Private Sub SetLayoutOneByOne(sender As Object, e As EventArgs) Handles OneByOneButton.Click
+    Private Sub SetLayoutOneByOne(sender As Object, e As EventArgs) Handles CloseButton.Click
         PreviewControl.Rows = 1
         PreviewControl.Columns = 1
         PreviewControl.Focus()
     End Sub
 
-    Private Sub ShowPageSetup(sender As Object, e As EventArgs) Handles SetupPageButton.Click
+    Private Sub ShowPageSetup(sender As Object, e As EventArgs) Handles CloseButton2.Click
         Dim ret As DialogResult = PageSetup.ShowDialog
         If (ret = DialogResult.OK) Then
 
@@ -145,7 +145,7 @@ Partial Public Class PrintPreview
         End If
     End Sub
 
-    Private Sub GoToPreviousPage(sender As Object, e As EventArgs) Handles PreviousPageButton.Click
+    Private Sub GoToPreviousPage(sender As Object, e As EventArgs) Handles PageSetupToolStripButton.Click
         ' Paging stops at the first page instead of going below zero.
         If (PreviewControl.StartPage > 0) Then
             PreviewControl.StartPage -= 1
@@ -220,21 +220,21 @@ Partial Public Class PrintPreview
     End Sub
 
     ' One page by n pages view
-    Private Sub SetLayoutTwoByThree(sender As Object, e As EventArgs) Handles TwoByThreeButton.Click
+    Private Sub SetLayoutTwoByThree(sender As Object, e As EventArgs) Handles CloseMenuItem.Click
         PreviewControl.Rows = 2
         PreviewControl.Columns = 3
         PreviewControl.Focus()
     End Sub
 
     ' One page by n pages view
-    Private Sub SetLayoutOneByThree(sender As Object, e As EventArgs) Handles OneByThreeButton.Click
+    Private Sub SetLayoutOneByThree(sender As Object, e As EventArgs) Handles PrintMenuItem.Click
         PreviewControl.Rows = 1
         PreviewControl.Columns = 3
         PreviewControl.Focus()
     End Sub
 
     ' One page by n pages view
-    Private Sub SetLayoutOneByTwo(sender As Object, e As EventArgs) Handles OneByTwoButton.Click
+    Private Sub SetLayoutOneByTwo(sender As Object, e As EventArgs) Handles FileMenuItem.Click
         PreviewControl.Rows = 1
         PreviewControl.Columns = 2
         PreviewControl.Focus()

@@ -60,7 +60,7 @@ Namespace Brarevia.NetPrint
                 _pageCount = 0
 
                 ' First of all determine the visible content size according to the Margins and headings
-                grGr = Document.PrinterSettings.CreateMeasurementGraphics(True)
+                grGr = CreateGraphics()
                 With Document.DefaultPageSettings
                     _fallbackColumnWidth = .Bounds.Width - .Margins.Left - .Margins.Right
                     ' Starts as the usable height inside the top and bottom margins and is reduced

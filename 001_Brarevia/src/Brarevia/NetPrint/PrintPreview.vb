@@ -44,15 +44,6 @@ Partial Public Class PrintPreview
 	Friend WithEvents m_PageSetupDialog As System.Windows.Forms.PageSetupDialog
 #End Region
 
-    <Description("Occurs when Print is called before the first page is printed."), Category("Action")> _
-    Public Event BeginPrint As BeginPrintEventHandler
-
-    <Description("Occurs when the last page has been printed."), Category("Action")> _
-    Public Event EndPrint As EndPrintEventHandler
-
-    <Description("Occurs when Print is called just before printing new page."), Category("Action")> _
-    Public Event PrintPage As PrintPageEventHandler
-
 #Region "Consts"
     Private Const BufferSize As Integer = 1024
     ''' <summary>
