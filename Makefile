@@ -1,0 +1,29 @@
+# Builds the library, the example and the tests; runs the tests and the example under Mono.
+# The tests and the example need an X display and a printer: `services` starts Xvfb on :99
+# (unless DISPLAY names another) and CUPS with the CUPS-PDF queue "PDF".
+DISPLAY ?= :99
+export DISPLAY
+NUGET_PACKAGES ?= $(HOME)/.nuget/packages
+XUNIT = $(NUGET_PACKAGES)/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
+OUT = bin/Debug/net48
+
+.PHONY: build services test example
+
+build:
+	dotnet build -nologo -v q 001_Brarevia/example/Example.vbproj
+	dotnet build -nologo -v q 001_Brarevia/tests/Tests.vbproj
+
+services:
+	@if [ "$(DISPLAY)" = ":99" ] && [ ! -e /tmp/.X11-unix/X99 ]; then \
+	  (Xvfb :99 -screen 0 1280x1024x24 >/dev/null 2>&1 &); \
+	  for i in $$(seq 50); do [ -e /tmp/.X11-unix/X99 ] && break; sleep 0.2; done; fi
+	@pgrep -x cupsd >/dev/null || /usr/sbin/cupsd
+	@for i in $$(seq 50); do lpstat -r >/dev/null 2>&1 && break; sleep 0.2; done
+	@lpstat -p PDF >/dev/null 2>&1 || { lpadmin -p PDF -v cups-pdf:/ -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd -E && lpadmin -d PDF; }
+
+test: build services
+	cd 001_Brarevia/tests/$(OUT) && mono $(XUNIT) Tests.exe
+
+# make example ARGS="listbox items.txt" (see 001_Brarevia/example/Program.vb for the kinds)
+example: build services
+	cd 001_Brarevia/example/$(OUT) && mono Example.exe $(ARGS)
