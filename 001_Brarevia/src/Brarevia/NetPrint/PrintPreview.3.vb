@@ -237,7 +237,12 @@ Partial Public Class PrintPreview
             ' Print raises BeginPrint and PrintPage synchronously, so the current page has to be
             ' set before this call.
             _currentPageNumber = Document.PrinterSettings.FromPage
+            ' The preview control keeps its own controller on the document; the job goes to the
+            ' printer through a standard one and the preview gets its controller back.
+            Dim previewController As PrintController = Document.PrintController
+            Document.PrintController = New StandardPrintController()
             Document.Print()
+            Document.PrintController = previewController
 
             Return True
         Finally

@@ -199,7 +199,10 @@ Partial Public Class PrintPreview
                 PrintPages(Me.Document.PrinterSettings.FromPage - 1)
                 _currentPageNumber = Me.Document.PrinterSettings.FromPage
 
+                Dim previewController As PrintController = Me.Document.PrintController
+                Me.Document.PrintController = New StandardPrintController()
                 Me.Document.Print()
+                Me.Document.PrintController = previewController
 
                 ' The preview is rebuilt only when one of the captured settings differs from the
                 ' snapshot.
