@@ -167,7 +167,7 @@ Namespace Brarevia.NetPrint
             Me.PageLabel.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
             Me.PageLabel.Name = "ToolStripLabel2"
             Me.PageLabel.Size = New System.Drawing.Size(147, 22)
-            Me.PageLabel.Text = "Lable2"
+            Me.PageLabel.Text = "Page %S of %M"
             '
             'btnCheckPaging
             '
