@@ -10,6 +10,7 @@ OUT = bin/Debug/net48
 .PHONY: build services test example
 
 build:
+	gcc -shared -fPIC -Wall -o 001_Brarevia/stubs/libuser32gdi32.so 001_Brarevia/stubs/user32gdi32.c -lX11 -lgdiplus
 	dotnet build -nologo -v q 001_Brarevia/example/Example.vbproj
 	dotnet build -nologo -v q 001_Brarevia/tests/Tests.vbproj
 
@@ -22,7 +23,7 @@ services:
 	@lpstat -p PDF >/dev/null 2>&1 || { lpadmin -p PDF -v cups-pdf:/ -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd -E && lpadmin -d PDF; }
 
 test: build services
-	cd 001_Brarevia/tests/$(OUT) && mono $(XUNIT) Tests.exe
+	cd 001_Brarevia/tests/$(OUT) && mono $(XUNIT) Tests.exe -noshadow
 
 # make example ARGS="listbox items.txt" (see 001_Brarevia/example/Program.vb for the kinds)
 example: build services

@@ -96,7 +96,7 @@ Partial Public Class PrintPreview
                 Dim bmUse As Image = CType(_contentControl, Image)
                 ' Only an image wider than tall turns landscape; 800x600 gives landscape, while a
                 ' square stays portrait.
-                Document.PrinterSettings.DefaultPageSettings.Landscape = (bmUse.Width > bmUse.Height)
+                Document.DefaultPageSettings.Landscape = (bmUse.Width > bmUse.Height)
                 bmUse = Nothing
             End If
 
@@ -182,7 +182,7 @@ Partial Public Class PrintPreview
             'Set landscape properly
             If iCntlType = ControlTypeEnum.ctForm Or iCntlType = ControlTypeEnum.ctImage Then
                 Dim bmUse As Image = CType(_contentControl, Image)
-                Document.PrinterSettings.DefaultPageSettings.Landscape = (bmUse.Width > bmUse.Height)
+                Document.DefaultPageSettings.Landscape = (bmUse.Width > bmUse.Height)
                 bmUse = Nothing
             End If
 
