@@ -123,10 +123,10 @@ Namespace Brarevia.NetPrint
                             If IsColumnVisible(r) Then
                                 ' Get width of each column, accumulate total width
                                 columns += GetColumnWidth(r)
-                                ' If overflow, increase rtbGrWi 
+                                ' If overflow, increase rtbGrWi; the overflowing column starts the next page
                                 If columns > _fallbackColumnWidth Then
                                     rtbGrWi += 1
-                                    columns = 0
+                                    columns = GetColumnWidth(r)
                                 End If
                             End If
                         Next
