@@ -40,7 +40,7 @@ Public Class GridJobsTest
                 data.Rows.InsertAt(data.NewRow(), 7)
                 Dim grid As New DataGridView With {.DataSource = data}
                 Assert.Equal(plain, Host.PagePixels(grid, setup:=
-                    Sub()
+                    Sub(preview)
                         grid.Columns("Col3").Visible = False
                         grid.Rows(7).Visible = False
                     End Sub))
