@@ -80,7 +80,7 @@ Public Class PrintJobsTest
     Friend Shared Function ColouredRows(ByVal count As Integer) As DataGridView
         Dim grid As New DataGridView With {.ColumnHeadersVisible = False, .CellBorderStyle = DataGridViewCellBorderStyle.None}
         grid.Columns.Add("c", "c")
-        grid.RowTemplate.Height = 13
+        grid.RowTemplate.Height = 17
         grid.Rows.Add(count)
         For i As Integer = 0 To count - 1
             grid.Rows(i).DefaultCellStyle.BackColor = Color.FromArgb((i Mod 4) * 64, (i \ 4 Mod 4) * 64, (i \ 16 Mod 4) * 64)

@@ -171,18 +171,12 @@ Namespace Brarevia.NetPrint
               controlHeight -= Me.GetHeaderHeight()
             End If
 
-            'If the row is shown
-            If (Me.IsRowShown(Me._footerPadding)) Then
-              'Store the row height
-              rowsHeight = Me.GetRowHeight(Me._footerPadding)
-            Else
-              ' A hidden row adds no height.
-              rowsHeight = 0
-            End If
+            ' Starts with the 20 units RenderPage leaves free at the bottom of each page, so the
+            ' rows skipped here are the rows a printed page holds.
+            rowsHeight = 20
 
             ' Stops before a row whose height would push the total past controlHeight, or when the
-            ' row count is reached. Because rowsHeight was seeded with the row at _footerPadding,
-            ' that row's height is counted in rowsHeight before the first test adds it again.
+            ' row count is reached.
             Do While (rowsHeight + Me.GetRowHeight(Me._footerPadding) <= controlHeight AndAlso Me._footerPadding < Me.GetRowCount())
               If Me.IsRowShown(Me._footerPadding) Then
                 rowsHeight += Me.GetRowHeight(Me._footerPadding)
