@@ -4,8 +4,7 @@ Public Class ListJobsTest
     Public Sub PreviewOfAListBoxPagesItsItems()
         Host.Run(
             Sub()
-                Dim list As New ListBox()
-                list.Items.AddRange(Host.Items(150))
+                Dim list As ListBox = Host.ListOf(150)
                 Using host As New Host(list)
                     Assert.True(host.Preview.DocumentPreview(list))
                     Dim pages As Integer = host.Preview.PrinterSettings.MaximumPage

@@ -34,8 +34,7 @@ Public Class PageTextsTest
     End Sub
 
     Private Shared Function Pages(ByVal setup As Action(Of PrintPreview)) As Integer()()
-        Dim list As New ListBox()
-        list.Items.AddRange(Host.Items(10))
+        Dim list As ListBox = Host.ListOf(10)
         Return Host.PagePixels(list, setup:=setup)
     End Function
 

@@ -4,8 +4,7 @@ Public Class PrintJobsTest
     Public Sub DocumentPrintWithoutDialogPrintsEveryPage()
         Host.Run(
             Sub()
-                Dim list As New ListBox()
-                list.Items.AddRange(Host.Items(150))
+                Dim list As ListBox = Host.ListOf(150)
                 Using host As New Host(list)
                     Dim events As New List(Of String)
                     AddHandler host.Preview.BeginPrint, Sub(e) events.Add("begin")
@@ -50,8 +49,7 @@ Public Class PrintJobsTest
     Public Sub PrintButtonPrintsWhenTheDialogIsAcceptedAndNothingWhenCancelled()
         Host.Run(
             Sub()
-                Dim list As New ListBox()
-                list.Items.AddRange(Host.Items(20))
+                Dim list As ListBox = Host.ListOf(20)
                 Using host As New Host(list)
                     host.Preview.DocumentPreview(list)
                     Dim print As ToolStripItem = host.Preview.Controls.OfType(Of ToolStrip)().First().Items("btnPrint")
