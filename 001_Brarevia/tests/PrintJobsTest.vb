@@ -49,10 +49,8 @@ Public Class PrintJobsTest
     Public Sub PrintButtonPrintsWhenTheDialogIsAcceptedAndNothingWhenCancelled()
         Host.Run(
             Sub()
-                Dim list As ListBox = Host.ListOf(20)
-                Using host As New Host(list)
-                    host.Preview.DocumentPreview(list)
-                    Dim print As ToolStripItem = host.Preview.Controls.OfType(Of ToolStrip)().First().Items("btnPrint")
+                Using host As Host = Host.OfList(20)
+                    Dim print As ToolStripItem = host.Tool("btnPrint")
                     host.OnDialog = Sub(dialog) dialog.CancelButton.PerformClick()
                     Assert.Null(Printer.PrintedPdf(Sub() print.PerformClick(), 5))
                     host.OnDialog = Sub(dialog) dialog.AcceptButton.PerformClick()
