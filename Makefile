@@ -6,6 +6,8 @@ export DISPLAY
 NUGET_PACKAGES ?= $(HOME)/.nuget/packages
 XUNIT = $(NUGET_PACKAGES)/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
 OUT = bin/Debug/net48
+# true when an X server answers on :99 (a socket left by a stopped server does not)
+X99_UP = python3 -c 'import socket; socket.socket(socket.AF_UNIX).connect("/tmp/.X11-unix/X99")' 2>/dev/null
 
 .PHONY: build services test example
 
@@ -15,9 +17,9 @@ build:
 	dotnet build -nologo -v q 001_Brarevia/tests/Tests.vbproj
 
 services:
-	@if [ "$(DISPLAY)" = ":99" ] && [ ! -e /tmp/.X11-unix/X99 ]; then \
+	@if [ "$(DISPLAY)" = ":99" ] && ! $(X99_UP); then \
 	  (Xvfb :99 -screen 0 1280x1024x24 >/dev/null 2>&1 &); \
-	  for i in $$(seq 50); do [ -e /tmp/.X11-unix/X99 ] && break; sleep 0.2; done; fi
+	  for i in $$(seq 50); do $(X99_UP) && break; sleep 0.2; done; fi
 	@pgrep -x cupsd >/dev/null || /usr/sbin/cupsd
 	@for i in $$(seq 50); do lpstat -r >/dev/null 2>&1 && break; sleep 0.2; done
 	@lpstat -p PDF >/dev/null 2>&1 || { lpadmin -p PDF -v cups-pdf:/ -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd -E && lpadmin -d PDF; }
