@@ -1,13 +1,14 @@
 # Builds the library, the example and the tests; runs the tests and the example under Mono.
-# The tests and the example need an X display and a printer: `services` starts Xvfb on :99
-# (unless DISPLAY names another) and CUPS with the CUPS-PDF queue "PDF".
+# The tests and the example need an X display and a printer: `services` starts Xvfb on the local
+# display DISPLAY names (:99 by default) unless a server answers there, waits until one answers,
+# and starts CUPS with the CUPS-PDF queue "PDF".
 DISPLAY ?= :99
 export DISPLAY
 NUGET_PACKAGES ?= $(HOME)/.nuget/packages
 XUNIT = $(NUGET_PACKAGES)/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
 OUT = bin/Debug/net48
-# true when an X server answers on :99 (a socket left by a stopped server does not)
-X99_UP = python3 -c 'import socket; socket.socket(socket.AF_UNIX).connect("/tmp/.X11-unix/X99")' 2>/dev/null
+# true when an X server answers on that display (a socket left by a stopped server does not)
+X_UP = python3 -c 'import os, socket; socket.socket(socket.AF_UNIX).connect("/tmp/.X11-unix/X" + os.environ["DISPLAY"][1:].split(".")[0])' 2>/dev/null
 
 .PHONY: build services test example
 
@@ -17,11 +18,10 @@ build:
 	dotnet build -nologo -v q 001_Brarevia/tests/Tests.vbproj
 
 services:
-	@if [ "$(DISPLAY)" = ":99" ] && ! $(X99_UP); then \
-	  (Xvfb :99 -screen 0 1280x1024x24 >/dev/null 2>&1 &); \
-	  for i in $$(seq 50); do $(X99_UP) && break; sleep 0.2; done; fi
+	@case "$(DISPLAY)" in :*) $(X_UP) || (Xvfb $(firstword $(subst ., ,$(DISPLAY))) -screen 0 1280x1024x24 >/dev/null 2>&1 &); \
+	  for i in $$(seq 300); do $(X_UP) && break; sleep 0.2; done;; esac
 	@pgrep -x cupsd >/dev/null || /usr/sbin/cupsd
-	@for i in $$(seq 50); do lpstat -r >/dev/null 2>&1 && break; sleep 0.2; done
+	@for i in $$(seq 300); do lpstat -r >/dev/null 2>&1 && break; sleep 0.2; done
 	@lpstat -p PDF >/dev/null 2>&1 || { lpadmin -p PDF -v cups-pdf:/ -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd -E && lpadmin -d PDF; }
 
 test: build services
