@@ -2,7 +2,9 @@
 # The tests and the example need an X display and a printer: `services` starts Xvfb on the local
 # display DISPLAY names (:99 by default) unless a server answers there, waits until one answers,
 # and starts CUPS with the CUPS-PDF queue "PDF".
-DISPLAY ?= :99
+ifeq ($(DISPLAY),)
+DISPLAY = :99
+endif
 export DISPLAY
 NUGET_PACKAGES ?= $(HOME)/.nuget/packages
 XUNIT = $(NUGET_PACKAGES)/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
