@@ -9,8 +9,10 @@ export DISPLAY
 NUGET_PACKAGES ?= $(HOME)/.nuget/packages
 XUNIT = $(NUGET_PACKAGES)/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
 OUT = bin/Debug/net48
-# true when an X server answers on that display (a socket left by a stopped server does not)
-X_UP = python3 -c 'import os, socket; socket.socket(socket.AF_UNIX).connect("/tmp/.X11-unix/X" + os.environ["DISPLAY"][1:].split(".")[0])' 2>/dev/null
+# the display without its screen, and true when an X server answers on it (a socket left by a
+# stopped server does not)
+XSERVER = $(firstword $(subst ., ,$(DISPLAY)))
+X_UP = python3 -c 'import socket; socket.socket(socket.AF_UNIX).connect("/tmp/.X11-unix/X$(patsubst :%,%,$(XSERVER))")' 2>/dev/null
 
 .PHONY: build services test example
 
@@ -20,7 +22,7 @@ build:
 	dotnet build -nologo -v q 001_Brarevia/tests/Tests.vbproj
 
 services:
-	@case "$(DISPLAY)" in :*) $(X_UP) || (Xvfb $(firstword $(subst ., ,$(DISPLAY))) -screen 0 1280x1024x24 >/dev/null 2>&1 &); \
+	@case "$(DISPLAY)" in :*) $(X_UP) || (Xvfb $(XSERVER) -screen 0 1280x1024x24 >/dev/null 2>&1 &); \
 	  for i in $$(seq 300); do $(X_UP) && break; sleep 0.2; done;; esac
 	@pgrep -x cupsd >/dev/null || /usr/sbin/cupsd
 	@for i in $$(seq 300); do lpstat -r >/dev/null 2>&1 && break; sleep 0.2; done
