@@ -44,6 +44,54 @@ Public Class GridJobsTest
                         grid.Columns("Col3").Visible = False
                         grid.Rows(7).Visible = False
                     End Sub))
+                ' A hidden last column ends each page on the row the shown columns end on.
+                Dim tallAndShort As Action(Of DataGridView) =
+                    Sub(view)
+                        For row As Integer = 0 To view.Rows.Count - 1
+                            view.Rows(row).Height = If(row Mod 2 = 0, 10, 200)
+                        Next
+                    End Sub
+                Dim shown As New DataGridView With {.DataSource = Table(1, 60), .AllowUserToAddRows = False}
+                Dim withHidden As New DataGridView With {.DataSource = Table(2, 60), .AllowUserToAddRows = False}
+                Assert.Equal(Host.PagePixels(shown, setup:=Sub(preview) tallAndShort(shown)), Host.PagePixels(withHidden, setup:=
+                    Sub(preview)
+                        tallAndShort(withHidden)
+                        withHidden.Columns(1).Visible = False
+                    End Sub))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ARowTallerOrAColumnWiderThanThePageGetsAPageOfItsOwn()
+        Host.Run(
+            Sub()
+                Dim grid As DataGridView = PrintJobsTest.ColouredRows(3)
+                Using host As New Host(grid)
+                    grid.Rows(1).Height = 2000
+                    host.Preview.DocumentPreview(grid)
+                    Assert.Equal(3, host.Preview.PrinterSettings.MaximumPage)
+                    Assert.Equal({0, 1, 2}, host.RenderPages().Select(Function(page) PrintJobsTest.FirstRowCode(New Bitmap(page))))
+                End Using
+                Dim wide As DataGridView = PrintJobsTest.ColouredColumns(900, 100)
+                Using host As New Host(wide)
+                    host.Preview.DocumentPreview(wide)
+                    Assert.Equal(2, host.Preview.PrinterSettings.MaximumPage)
+                    Assert.Equal({0, 1}, host.RenderPages().Select(Function(page) PrintJobsTest.FirstRowCode(New Bitmap(page))))
+                    wide.ColumnHeadersVisible = True
+                    host.Preview.DocumentPreview(wide)
+                    Assert.All(host.RenderPages(), Sub(page) Assert.True(WindowAndTextJobsTest.Inked(New Bitmap(page), New Rectangle(45, 55, 90, 2)), "header"))
+                End Using
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub HeaderAndCellTextsWrapWhenTheGridStyleSaysSo()
+        Host.Run(
+            Sub()
+                Dim wrapped As Integer() = InkedLines(DataGridViewTriState.True)
+                Dim unwrapped As Integer() = InkedLines(DataGridViewTriState.False)
+                Assert.True(wrapped(0) > 2 * unwrapped(0), "header")
+                Assert.True(wrapped(1) > 2 * unwrapped(1), "cell")
             End Sub)
     End Sub
 
@@ -81,6 +129,28 @@ Public Class GridJobsTest
                 End Using
             End Sub)
     End Sub
+
+    ''' <summary>
+    ''' The pixel lines with ink in the header and in the first cell of a one-column grid whose
+    ''' long texts have the given wrap mode.
+    ''' </summary>
+    Private Shared Function InkedLines(ByVal wrap As DataGridViewTriState) As Integer()
+        Dim grid As New DataGridView With {.AllowUserToAddRows = False, .ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.EnableResizing, .ColumnHeadersHeight = 60}
+        grid.Columns.Add("c", "alpha beta gamma delta epsilon")
+        grid.Columns(0).Width = 80
+        grid.ColumnHeadersDefaultCellStyle.WrapMode = wrap
+        grid.DefaultCellStyle.WrapMode = wrap
+        grid.RowTemplate.Height = 60
+        grid.Rows.Add("alpha beta gamma delta epsilon")
+        Dim page As Integer() = Host.PagePixels(grid)(0)
+        Dim lines As Integer() = {0, 0}
+        For y As Integer = 55 + 2 To 55 + 120 - 2
+            If Enumerable.Range(45 + 2, 76).Any(Function(x) Color.FromArgb(page(y * 827 + x)).GetBrightness() < 0.5) Then
+                lines(If(y < 55 + 60, 0, 1)) += 1
+            End If
+        Next
+        Return lines
+    End Function
 
     Friend Shared Function Table(ByVal columns As Integer, ByVal rows As Integer) As DataTable
         Dim result As New DataTable("Data")

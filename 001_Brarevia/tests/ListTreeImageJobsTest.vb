@@ -30,7 +30,8 @@ Public Class ListTreeImageJobsTest
                 view.Columns.Add("Name", 120)
                 view.Columns.Add("Value", 80)
                 For i As Integer = 0 To 99
-                    view.Items.Add("Row " & i).SubItems.Add("v" & i)
+                    Dim item As ListViewItem = view.Items.Add("Row " & i)
+                    If i <> 3 Then item.SubItems.Add("v" & i)
                 Next
                 Using host As New Host(view)
                     host.Preview.DocumentPreview(view)
@@ -38,8 +39,47 @@ Public Class ListTreeImageJobsTest
                     Dim pages As Image() = host.RenderPages()
                     Assert.True(pages.Length > 1)
                     Assert.Equal(host.Preview.PrinterSettings.MaximumPage, pages.Length)
-                    Assert.True(WindowAndTextJobsTest.Inked(New Bitmap(pages(0)), New Rectangle(47, 57, 40, 10)), "column header")
+                    Dim first As New Bitmap(pages(0))
+                    Assert.True(WindowAndTextJobsTest.Inked(first, New Rectangle(47, 57, 40, 10)), "column header")
+                    ' Each text prints in its own cell, and the subitem row 3 lacks prints blank.
+                    Assert.False(WindowAndTextJobsTest.Inked(first, New Rectangle(0, 0, first.Width, 55)), "text above the header")
+                    Dim header As Integer = CInt(view.Font.Height * 1.2)
+                    Dim row As Integer = view.GetItemRect(0).Height
+                    For i As Integer = 0 To 19
+                        Dim top As Integer = 55 + header + i * row
+                        Assert.True(WindowAndTextJobsTest.Inked(first, New Rectangle(47, top + 1, 116, row - 2)), "Row " & i)
+                        Assert.Equal(i <> 3, WindowAndTextJobsTest.Inked(first, New Rectangle(167, top + 1, 76, row - 2)))
+                    Next
                 End Using
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ATreeNodePrintsItsOwnBackAndForeColourWithOrWithoutAFontOfItsOwn()
+        Host.Run(
+            Sub()
+                Dim tree As New TreeView With {.BackColor = Color.Yellow, .ShowLines = False, .ShowRootLines = False}
+                tree.Nodes.Add(New TreeNode("Back") With {.BackColor = Color.Lime})
+                tree.Nodes.Add(New TreeNode("Fore") With {.ForeColor = Color.Red})
+                tree.Nodes.Add(New TreeNode("Font") With {.ForeColor = Color.Blue, .NodeFont = New Font(tree.Font, FontStyle.Bold)})
+                Dim colours As New List(Of HashSet(Of Integer))
+                Using host As New Host(tree)
+                    host.Preview.DocumentPreview(tree)
+                    Dim page As New Bitmap(host.RenderPages()(0))
+                    For Each node As TreeNode In tree.Nodes
+                        Dim seen As New HashSet(Of Integer)
+                        For y As Integer = 55 + node.Bounds.Top + 1 To 55 + node.Bounds.Bottom - 2
+                            For x As Integer = 47 To 400
+                                seen.Add(page.GetPixel(x, y).ToArgb())
+                            Next
+                        Next
+                        colours.Add(seen)
+                    Next
+                End Using
+                Assert.Contains(Color.Lime.ToArgb(), colours(0))
+                Assert.Contains(Color.Red.ToArgb(), colours(1))
+                Assert.Contains(Color.Yellow.ToArgb(), colours(2))
+                Assert.DoesNotContain(Color.White.ToArgb(), colours(2))
             End Sub)
     End Sub
 

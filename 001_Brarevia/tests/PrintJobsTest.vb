@@ -42,6 +42,18 @@ Public Class PrintJobsTest
                     Assert.Equal(2, Printer.PageCount(pdf))
                     Assert.Equal(previewPage2, FirstRowCode(Printer.Page(pdf, 1)))
                 End Using
+                ' Columns of differing widths: the second page starts on the column the preview
+                ' shows first on it.
+                Dim columns As DataGridView = ColouredColumns(400, 100, 100, 100, 400, 100, 100, 100)
+                Using host As New Host(columns)
+                    host.Preview.PageMargins = New Margins(0, 0, 0, 0)
+                    host.Preview.DocumentPreview(columns)
+                    Assert.Equal(4, FirstRowCode(New Bitmap(host.RenderPages()(1))))
+                    host.Preview.DocumentPreview(columns)
+                    host.ShowPages()
+                    host.OnDialog = Sub(dialog) ChoosePages(dialog, 2, 2)
+                    Assert.Equal(4, FirstRowCode(Printer.Page(Printer.PrintedPdf(Sub() host.Preview.DocumentPrint(columns)), 1)))
+                End Using
             End Sub)
     End Sub
 
@@ -79,9 +91,26 @@ Public Class PrintJobsTest
         grid.RowTemplate.Height = 17
         grid.Rows.Add(count)
         For i As Integer = 0 To count - 1
-            grid.Rows(i).DefaultCellStyle.BackColor = Color.FromArgb((i Mod 4) * 64, (i \ 4 Mod 4) * 64, (i \ 16 Mod 4) * 64)
+            grid.Rows(i).DefaultCellStyle.BackColor = CodeColour(i)
         Next
         Return grid
+    End Function
+
+    ''' <summary>A grid of one row whose columns have the given widths and a background colour that tells their index.</summary>
+    Friend Shared Function ColouredColumns(ParamArray ByVal widths As Integer()) As DataGridView
+        Dim grid As New DataGridView With {.ColumnHeadersVisible = False, .CellBorderStyle = DataGridViewCellBorderStyle.None, .AllowUserToAddRows = False}
+        For i As Integer = 0 To widths.Length - 1
+            grid.Columns.Add("c" & i, "c" & i)
+            grid.Columns(i).Width = widths(i)
+            grid.Columns(i).DefaultCellStyle.BackColor = CodeColour(i)
+        Next
+        grid.Rows.Add()
+        Return grid
+    End Function
+
+    ''' <summary>The colour that FirstRowCode reads back as the index modulo 64.</summary>
+    Private Shared Function CodeColour(ByVal index As Integer) As Color
+        Return Color.FromArgb((index Mod 4) * 64, (index \ 4 Mod 4) * 64, (index \ 16 Mod 4) * 64)
     End Function
 
     ''' <summary>The colour code (row index modulo 64) of the first row drawn on a page.</summary>

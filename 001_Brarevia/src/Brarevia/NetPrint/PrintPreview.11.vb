@@ -105,6 +105,7 @@ Namespace Brarevia.NetPrint
         Dim tr As Integer
         Do
           Dim rowsWidth As Integer = 0
+          Dim firstColumn As Integer = Me._headerPadding
           ' _headerPadding is the column cursor in display order and _footerPadding is the row
           ' cursor. Both are fields, so the position reached here is kept for the next print or
           ' preview pass.
@@ -119,17 +120,20 @@ Namespace Brarevia.NetPrint
             rowsWidth = 0
           End If
 
-          ' The width test runs before the column is added, so the column that pushes rowsWidth
-          ' past controlWidth is still consumed. For example, with 650 available and columns of
-          ' 300, 300 and 200, all three go on one page (total 800).
-          Do While (rowsWidth <= controlWidth AndAlso Me._headerPadding < Me.GetColumnCount())
-            tr = Me.GetColumnIndexByDisplay(Me._headerPadding)
-
-            If Me.IsColumnVisible(tr) Then
-              rowsWidth += Me.GetColumnWidth(tr)
-            End If
-
+          ' rowsWidth holds the columns taken so far plus the next one, and that next column is
+          ' taken while the total stays within controlWidth, as RenderPage does. For example, with
+          ' 650 available and columns of 300, 300 and 200, the first two go on one page (600) and
+          ' the third starts the next. A page's first column is taken even when it is wider.
+          Do While ((rowsWidth <= controlWidth OrElse Me._headerPadding = firstColumn) AndAlso Me._headerPadding < Me.GetColumnCount())
             Me._headerPadding += 1
+
+            If Me._headerPadding < Me.GetColumnCount() Then
+              tr = Me.GetColumnIndexByDisplay(Me._headerPadding)
+
+              If Me.IsColumnVisible(tr) Then
+                rowsWidth += Me.GetColumnWidth(tr)
+              End If
+            End If
           Loop
 
 
@@ -176,8 +180,8 @@ Namespace Brarevia.NetPrint
             rowsHeight = 20
 
             ' Stops before a row whose height would push the total past controlHeight, or when the
-            ' row count is reached.
-            Do While (rowsHeight + Me.GetRowHeight(Me._footerPadding) <= controlHeight AndAlso Me._footerPadding < Me.GetRowCount())
+            ' row count is reached. The first shown row is taken however tall it is.
+            Do While ((rowsHeight = 20 OrElse rowsHeight + Me.GetRowHeight(Me._footerPadding) <= controlHeight) AndAlso Me._footerPadding < Me.GetRowCount())
               If Me.IsRowShown(Me._footerPadding) Then
                 rowsHeight += Me.GetRowHeight(Me._footerPadding)
               End If

@@ -146,9 +146,11 @@ Namespace Brarevia.NetPrint
             ElseIf TypeOf (Me._contentControl) Is ListView Then
                 Dim objListView As ListView = CType(Me._contentControl, ListView)
 
-                ' Items(intRow) and SubItems(intColumn) throw when the row has fewer subitems than
-                ' the requested column.
-                Return objListView.Items(intRow).SubItems(intColumn).BackColor
+                ' A row with fewer subitems than the requested column keeps the control's
+                ' BackColor set above.
+                If intColumn < objListView.Items(intRow).SubItems.Count Then
+                    Return objListView.Items(intRow).SubItems(intColumn).BackColor
+                End If
 
             ElseIf TypeOf (Me._contentControl) Is TreeView Then
                 Dim objTreeView As TreeView = CType(Me._contentControl, TreeView)
@@ -156,10 +158,8 @@ Namespace Brarevia.NetPrint
                 ' When no node is found for the row, the control's BackColor set above is
                 ' returned.
                 If Not objCurrentNode Is Nothing Then
-                    If Not objCurrentNode.NodeFont Is Nothing Then
-                        If Not objCurrentNode.ForeColor.IsEmpty Then
-                            Return objCurrentNode.BackColor
-                        End If
+                    If Not objCurrentNode.BackColor.IsEmpty Then
+                        Return objCurrentNode.BackColor
                     End If
                 End If
             End If
@@ -250,7 +250,9 @@ Namespace Brarevia.NetPrint
             ElseIf TypeOf (Me._contentControl) Is ListView Then
                 Dim objListView As ListView = CType(Me._contentControl, ListView)
 
-                Return objListView.Items(intRow).SubItems(intColumn).Font
+                If intColumn < objListView.Items(intRow).SubItems.Count Then
+                    Return objListView.Items(intRow).SubItems(intColumn).Font
+                End If
 
             ElseIf TypeOf (Me._contentControl) Is TreeView Then
                 Dim objTreeView As TreeView = CType(Me._contentControl, TreeView)
@@ -299,16 +301,16 @@ Namespace Brarevia.NetPrint
             ElseIf TypeOf (Me._contentControl) Is ListView Then
                 Dim objListView As ListView = CType(Me._contentControl, ListView)
 
-                Return objListView.Items(intRow).SubItems(intColumn).ForeColor
+                If intColumn < objListView.Items(intRow).SubItems.Count Then
+                    Return objListView.Items(intRow).SubItems(intColumn).ForeColor
+                End If
 
             ElseIf TypeOf (Me._contentControl) Is TreeView Then
                 Dim objTreeView As TreeView = CType(Me._contentControl, TreeView)
                 Dim objCurrentNode As TreeNode = FindNodeAtRow(objTreeView.Nodes, intRow)
                 If Not objCurrentNode Is Nothing Then
-                    If Not objCurrentNode.NodeFont Is Nothing Then
-                        If Not objCurrentNode.ForeColor.IsEmpty Then
-                            Return objCurrentNode.ForeColor
-                        End If
+                    If Not objCurrentNode.ForeColor.IsEmpty Then
+                        Return objCurrentNode.ForeColor
                     End If
                 End If
             End If
@@ -325,12 +327,16 @@ Namespace Brarevia.NetPrint
                 If objDataGridView.Item(intColumn, intRow).InheritedStyle.WrapMode = DataGridViewTriState.NotSet OrElse _
                    objDataGridView.Item(intColumn, intRow).InheritedStyle.WrapMode = dataGridViewTriState.False Then
                     GetCellWrapFlags = Drawing.StringFormatFlags.NoWrap
+                Else
+                    GetCellWrapFlags = 0
                 End If
             ElseIf TypeOf (Me._contentControl) Is ListView Then
                 Dim objListView As ListView = CType(Me._contentControl, ListView)
 
                 If Not objListView.LabelWrap Then
                     GetCellWrapFlags = Drawing.StringFormatFlags.NoWrap
+                Else
+                    GetCellWrapFlags = 0
                 End If
             End If
 
@@ -394,7 +400,8 @@ Namespace Brarevia.NetPrint
             ElseIf TypeOf (Me._contentControl) Is ListView Then
                 Dim objListView As ListView = CType(Me._contentControl, ListView)
 
-                If Not objListView.Items(intRow).SubItems(intColumn).Text Is Nothing Then
+                ' A row with fewer subitems than the requested column prints as "".
+                If intColumn < objListView.Items(intRow).SubItems.Count AndAlso Not objListView.Items(intRow).SubItems(intColumn).Text Is Nothing Then
                     GetCellText = objListView.Items(intRow).SubItems(intColumn).Text
                 End If
             ElseIf TypeOf (Me._contentControl) Is TreeView Then

@@ -10,8 +10,8 @@ Partial Public Class PrintPreview
 
     ''' <summary>
     ''' Returns the printable text of a cell. Row and column indexes go straight to the control's
-    ''' collections, which throw when out of range. The result is an empty string for null or DBNull
-    ''' values, a missing tree node or an unsupported control.
+    ''' collections, which throw when out of range. The result is an empty string for null values, a
+    ''' DataGrid DBNull without a table style, a missing tree node or an unsupported control.
     ''' </summary>
     Private Function GetCellText2(ByVal iRow As Integer, ByVal iColumn As Integer) As String
         Dim strBuffer As String = ""
@@ -32,6 +32,7 @@ Partial Public Class PrintPreview
                     If Not IsDBNull(dsData.Tables(i).Rows(iRow)(iColumn)) Then
                         strBuffer = dsData.Tables(i).Rows(iRow)(iColumn).ToString
                     Else
+                        dgtsCurrent = FindTableStyle(dgGrid)
                         If dgtsCurrent IsNot Nothing Then
                             strBuffer = dgtsCurrent.GridColumnStyles.Item(iColumn).NullText
                         End If
@@ -67,7 +68,8 @@ Partial Public Class PrintPreview
         ElseIf TypeOf _contentControl Is ListView Then
             Dim lvwList As ListView = _contentControl
 
-            If lvwList.Items(iRow).SubItems(iColumn).Text IsNot Nothing Then
+            ' A row with fewer subitems than the requested column keeps the empty text.
+            If iColumn < lvwList.Items(iRow).SubItems.Count AndAlso lvwList.Items(iRow).SubItems(iColumn).Text IsNot Nothing Then
                 strBuffer = lvwList.Items(iRow).SubItems(iColumn).Text
             End If
 
@@ -247,7 +249,7 @@ Partial Public Class PrintPreview
 
             objCell = dgvData.Rows(iRow).Cells(iColumn)
 
-            If objCell.Value IsNot Nothing Then
+            If objCell.Value IsNot Nothing AndAlso Not IsDBNull(objCell.Value) Then
                 If TypeOf objCell Is DataGridViewCheckBoxCell Then
 
                     If CBool(objCell.Value) Then
@@ -544,11 +546,13 @@ Partial Public Class PrintPreview
         ElseIf TypeOf objControl Is DataGridView Then
             ctType = ControlTypeEnum.ctDataGridView
 
+        ElseIf TypeOf objControl Is CheckedListBox Then
+            ' CheckedListBox inherits from ListBox, so this test must stay ahead of the ListBox
+            ' test.
+            ctType = ControlTypeEnum.ctCheckedListBox
+
         ElseIf TypeOf objControl Is ListBox Then
             ctType = ControlTypeEnum.ctListBox
-
-        ElseIf TypeOf objControl Is CheckedListBox Then
-            ctType = ControlTypeEnum.ctCheckedListBox
 
         ElseIf TypeOf objControl Is ListView Then
             If CType(objControl, ListView).View <> System.Windows.Forms.View.Details Then
@@ -589,11 +593,11 @@ Partial Public Class PrintPreview
             Dim dgvView As DataGridView
 
             dgvView = _contentControl
-            ' Fonts are tried in this order: DefaultCellStyle, then RowsDefaultCellStyle, then the
+            ' Fonts are tried in this order: RowsDefaultCellStyle, then DefaultCellStyle, then the
             ' grid's own font. The first one that is set wins.
-            fnFont = dgvView.DefaultCellStyle.Font
+            fnFont = dgvView.RowsDefaultCellStyle.Font
 
-            If fnFont Is Nothing Then fnFont = dgvView.RowsDefaultCellStyle.Font
+            If fnFont Is Nothing Then fnFont = dgvView.DefaultCellStyle.Font
             If fnFont Is Nothing Then fnFont = dgvView.Font
 
 

@@ -71,11 +71,15 @@ Partial Public Class PrintPreview
             If gridView.Columns(columnIndex).HeaderCell.InheritedStyle.WrapMode = DataGridViewTriState.NotSet OrElse _
                 gridView.Columns(columnIndex).HeaderCell.InheritedStyle.WrapMode = DataGridViewTriState.False Then
                 iStringFormatFlags = StringFormatFlags.NoWrap
+            Else
+                iStringFormatFlags = 0
             End If
         ElseIf TypeOf _contentControl Is ListView Then
             Dim list As ListView = CType(_contentControl, ListView)
             If list.LabelWrap = False Then
                 iStringFormatFlags = StringFormatFlags.NoWrap
+            Else
+                iStringFormatFlags = 0
             End If
         End If
         Return iStringFormatFlags

@@ -124,7 +124,8 @@ Namespace Brarevia.NetPrint
                                 ' Get width of each column, accumulate total width
                                 columns += GetColumnWidth(r)
                                 ' If overflow, increase rtbGrWi; the overflowing column starts the next page
-                                If columns > _fallbackColumnWidth Then
+                                ' unless it is alone on its page, which it then fills by itself
+                                If columns > _fallbackColumnWidth AndAlso columns > GetColumnWidth(r) Then
                                     rtbGrWi += 1
                                     columns = GetColumnWidth(r)
                                 End If
@@ -136,8 +137,9 @@ Namespace Brarevia.NetPrint
                         For r = 0 To _columnOffset - 1
                             If IsRowShown(r) Then
                                 rows += GetRowHeight(r)
-                                ' If overflow, increase rtbGrHe 
-                                If rows > _pageNumberSpacing Then
+                                ' If overflow, increase rtbGrHe; a row alone on its page fills
+                                ' it by itself, however tall
+                                If rows > _pageNumberSpacing AndAlso rows > GetRowHeight(r) Then
                                     rtbGrHe += 1
                                     rows = 0
                                     ' Stepping back makes Next revisit the overflowing row, so it

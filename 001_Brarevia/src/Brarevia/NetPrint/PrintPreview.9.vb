@@ -51,6 +51,7 @@ Partial Public Class PrintPreview
         Dim PrintUnitY As Integer = 0
         Dim TempY As Integer = 0
         Dim lineEndY As Integer = 0
+        Dim rowsTop As Integer = 0
 
         Try
             Dim blnFirstColumn As Boolean
@@ -103,8 +104,9 @@ Partial Public Class PrintPreview
                         strFormat.Alignment = StringAlignment.Far
                         strFormat.LineAlignment = StringAlignment.Near
                 End Select
+                gdiCellBrush.Color = _pageNumberColor
                 ev.Graphics.DrawString(ResolvePageText(_currentPageNumber, _pageCount), _
-                    _pageNumberFont, New SolidBrush(_pageNumberColor), gdiCellRect, strFormat)
+                    _pageNumberFont, gdiCellBrush, gdiCellRect, strFormat)
                 ' A top band moves the remaining area down. The bottom bands below only shrink its
                 ' height, because they are drawn against the bottom edge with LineAlignment Far.
                 ' The bottom page number is drawn first, so the second footer text sits above it.
@@ -123,8 +125,9 @@ Partial Public Class PrintPreview
                         strFormat.Alignment = StringAlignment.Far
                         strFormat.LineAlignment = StringAlignment.Near
                 End Select
+                gdiCellBrush.Color = _footerColor2
                 ev.Graphics.DrawString(ResolveFooterText(), _captionFont, _
-                    New SolidBrush(_footerColor2), gdiCellRect, strFormat)
+                    gdiCellBrush, gdiCellRect, strFormat)
                 gdiCellRect.Y += (_captionHeight)
                 gdiCellRect.Height -= (_captionHeight)
             End If
@@ -142,8 +145,9 @@ Partial Public Class PrintPreview
                         strFormat.Alignment = StringAlignment.Far
                         strFormat.LineAlignment = StringAlignment.Far
                 End Select
+                gdiCellBrush.Color = _pageNumberColor
                 ev.Graphics.DrawString(ResolvePageText(_currentPageNumber, _pageCount), _
-                    _pageNumberFont, New SolidBrush(_pageNumberColor), _
+                    _pageNumberFont, gdiCellBrush, _
                     gdiCellRect, strFormat)
                 gdiCellRect.Height -= (_footerHeight)
             End If
@@ -159,8 +163,9 @@ Partial Public Class PrintPreview
                         strFormat.Alignment = StringAlignment.Far
                         strFormat.LineAlignment = StringAlignment.Far
                 End Select
+                gdiCellBrush.Color = _footerColor
                 ev.Graphics.DrawString(ResolveHeaderText(), _headerFont, _
-                   New SolidBrush(_footerColor), gdiCellRect, strFormat)
+                   gdiCellBrush, gdiCellRect, strFormat)
                 gdiCellRect.Height -= (_footerHeight2)
             End If
 
@@ -185,8 +190,9 @@ Partial Public Class PrintPreview
                 ' A column is taken while its right edge stays within the margin width. Example:
                 ' left margin 100, width 600, columns 250, 250 and 200. After two columns X is
                 ' 600, and 600 + 200 - 100 = 700 > 600, so the third column waits for the next
-                ' page. Hidden columns have width 0 and never end the loop.
-                While gdiCellRect.X + gdiCellRect.Width - PrintUnitX <= PagWidth AndAlso _headerPadding < _itemCount
+                ' page. Hidden columns have width 0 and never end the loop. The first shown column
+                ' of a page is taken even when it is wider than the page.
+                While (gdiCellRect.X + gdiCellRect.Width - PrintUnitX <= PagWidth OrElse gdiCellRect.X = PrintUnitX) AndAlso _headerPadding < _itemCount
                     gdiCellRect.Y = PrintUnitY
                     colIndex = GetColumnIndexByDisplay(_headerPadding)
                     If IsColumnVisible(colIndex) Then
@@ -236,19 +242,21 @@ Partial Public Class PrintPreview
 
             ' Same fit test as the header pass, so the body covers exactly the columns whose
             ' headers were drawn.
-            While gdiCellRect.X + gdiCellRect.Width - PrintUnitX <= PagWidth AndAlso _headerPadding < _itemCount
+            While (gdiCellRect.X + gdiCellRect.Width - PrintUnitX <= PagWidth OrElse gdiCellRect.X = PrintUnitX) AndAlso _headerPadding < _itemCount
                 If IsHeaderVisible() Then
                     ' Rows start GetHeaderHeight below the top when headers are shown.
                     gdiCellRect.Y = PrintUnitY + GetHeaderHeight()
                 Else
                     gdiCellRect.Y = PrintUnitY
                 End If
+                rowsTop = gdiCellRect.Y
                 colIndex = GetColumnIndexByDisplay(_headerPadding)
                 If IsColumnVisible(colIndex) Then
                     blnFirstRow = True
                     ' A row is printed while its bottom, measured from PrintUnitY, stays within
-                    ' PagHeight. Rows with IsRowShown false are consumed without moving Y.
-                    While _footerPadding < GetRowCount() AndAlso gdiCellRect.Y + GetRowHeight(_footerPadding) - PrintUnitY <= PagHeight
+                    ' PagHeight, and the first shown row of the column however tall it is. Rows
+                    ' with IsRowShown false are consumed without moving Y.
+                    While _footerPadding < GetRowCount() AndAlso (gdiCellRect.Y + GetRowHeight(_footerPadding) - PrintUnitY <= PagHeight OrElse gdiCellRect.Y = rowsTop)
                         If IsRowShown(_footerPadding) Then
                             colIndex = GetColumnIndexByDisplay(_headerPadding)
                             gdiCellRect.Height = GetRowHeight(_footerPadding)
@@ -458,7 +466,9 @@ Partial Public Class PrintPreview
                                         fltHeight = SystemInformation.MenuCheckSize.Height
                                         ' When half the box would pass the cell's right or bottom
                                         ' edge, its size is cut to twice the remaining room. A box
-                                        ' with no room left is skipped.
+                                        ' with no room left is skipped. The box is centred on the
+                                        ' row's middle.
+                                        TempY = CInt(gdiCellRect.Y + gdiCellRect.Height / 2)
                                         If TempX + fltWidth / 2 > gdiCellRect.Right Then
                                             fltWidth = (gdiCellRect.Right - TempX) * 2
                                         End If
@@ -518,6 +528,7 @@ Partial Public Class PrintPreview
                                 ' the image and the text.
                                 Case ButtonKind.Next, ButtonKind.Last
                                     TempX = gdiCellRect.X
+                                    TempY = gdiCellRect.Y
                                     If IsCheckBoxColumn(colIndex) Then
                                         cellCheckVal = GetCellValue(_footerPadding, colIndex)
                                         gdiCheckBoxState = ButtonState.Flat
@@ -569,7 +580,10 @@ Partial Public Class PrintPreview
                                         ' draw at natural size with the clip set to the cell,
                                         ' which cuts off any overhang. The saved clip is restored
                                         ' right after drawing.
-                                        gdiOldClip = ev.Graphics.Clip.Clone()
+                                        ' Clip returns a copy; the copy kept for the previous cell is
+                                        ' released first.
+                                        If gdiOldClip IsNot Nothing Then gdiOldClip.Dispose()
+                                        gdiOldClip = ev.Graphics.Clip
                                         If GetImageLayout(_footerPadding, colIndex) = DisplayMode.Normal OrElse GetImageLayout(_footerPadding, colIndex) = DisplayMode.None Then
                                             Select Case GetColumnAlignment(_footerPadding, colIndex)
                                                 Case CellAlignment.None
@@ -603,7 +617,7 @@ Partial Public Class PrintPreview
                                                     TempX = gdiCellRect.X
                                                     TempY = gdiCellRect.Y + gdiCellRect.Height - imagCell.Height
                                             End Select
-                                            ev.Graphics.Clip = New Region(gdiCellRect)
+                                            ev.Graphics.SetClip(gdiCellRect)
                                             ev.Graphics.DrawImage(imagCell, TempX, TempY, imagCell.Width, imagCell.Height)
                                             ev.Graphics.Clip = gdiOldClip
                                         ElseIf GetImageLayout(_footerPadding, colIndex) = DisplayMode.FitToPage Then
@@ -688,7 +702,7 @@ Partial Public Class PrintPreview
                                 If _headerPadding + 1 >= _itemCount Then
                                     ev.Graphics.DrawLine(gdiGridPen, gdiCellRect.X + gdiCellRect.Width, gdiCellRect.Y, gdiCellRect.X + gdiCellRect.Width, gdiCellRect.Y + gdiCellRect.Height)
                                 Else
-                                    If gdiCellRect.X + GetColumnWidth(GetColumnIndexByDisplay(_headerPadding + 1)) + GetColumnWidth(GetColumnIndexByDisplay(_headerPadding + 1)) - PrintUnitX > Me.Width Then
+                                    If gdiCellRect.X + GetColumnWidth(colIndex) + GetColumnWidth(GetColumnIndexByDisplay(_headerPadding + 1)) - PrintUnitX > PagWidth Then
                                         ev.Graphics.DrawLine(gdiGridPen, gdiCellRect.X + gdiCellRect.Width, gdiCellRect.Y, gdiCellRect.X + gdiCellRect.Width, gdiCellRect.Y + gdiCellRect.Height)
                                     End If
                                 End If
@@ -710,8 +724,9 @@ Partial Public Class PrintPreview
                     colIndex = GetColumnIndexByDisplay(_headerPadding)
                     gdiCellRect.X += GetColumnWidth(colIndex)
                 Else
-                    ' hidden column: only count the rows that fit
-                    While gdiCellRect.Y + gdiCellRect.Height - PrintUnitY <= PagHeight AndAlso _footerPadding < GetRowCount()
+                    ' hidden column: only count the rows that fit, with the same test as a shown
+                    ' column
+                    While _footerPadding < GetRowCount() AndAlso (gdiCellRect.Y + GetRowHeight(_footerPadding) - PrintUnitY <= PagHeight OrElse gdiCellRect.Y = rowsTop)
                         If IsRowShown(_footerPadding) Then
                             gdiCellRect.Height = GetRowHeight(_footerPadding)
                             gdiCellRect.Y += GetRowHeight(_footerPadding)
