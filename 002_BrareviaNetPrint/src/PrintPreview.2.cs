@@ -191,18 +191,11 @@ namespace Brarevia.NetPrint
 
                             // calculate the current line when the lines goes beyond
                             // the printable lines per page
-                            if (HasPageLine(xPageLineIndex))
-                            {
-                                totalheight = GetLinePaintHeight(xPageLineIndex);
-                            }
-                            else
-                            {
-                                totalheight = 0;
-                            }
+                            totalheight = 0;
 
                             // Page lines are added until the next one would overflow the remaining
-                            // height or the upper bound is reached. The first line is counted once
-                            // in the start value and again inside the loop.
+                            // height or the upper bound is reached; the loop counts each line once,
+                            // the first one included.
                             while (totalheight + GetLinePaintHeight(xPageLineIndex) <= pageheight && xPageLineIndex < GetPageLinesUpperBound())
                             {
                                 if (HasPageLine(xPageLineIndex))
