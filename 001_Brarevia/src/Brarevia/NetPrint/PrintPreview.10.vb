@@ -100,7 +100,9 @@ Namespace Brarevia.NetPrint
                         ' The text is drawn into the whole remaining area, so LineAlignment alone
                         ' puts it at the top; the band is then cut off so later text and the image
                         ' start below it.
-                        e.Graphics.DrawString(ResolvePageText(_currentPageNumber, _pageCount), _pageNumberFont, New System.Drawing.SolidBrush(_pageNumberColor), pageImageRectangle, sfPageText)
+                        Using textBrush As New System.Drawing.SolidBrush(_pageNumberColor)
+                            e.Graphics.DrawString(ResolvePageText(_currentPageNumber, _pageCount), _pageNumberFont, textBrush, pageImageRectangle, sfPageText)
+                        End Using
                         ' ****
                         ' Set new Height (lose page number height)
                         ' ****
@@ -135,7 +137,9 @@ Namespace Brarevia.NetPrint
                     ' ****
                     ' Draw Text
                     ' ****
-                    e.Graphics.DrawString(ResolveFooterText(), _captionFont, New System.Drawing.SolidBrush(_footerColor2), pageImageRectangle, sfPageText)
+                    Using textBrush As New System.Drawing.SolidBrush(_footerColor2)
+                        e.Graphics.DrawString(ResolveFooterText(), _captionFont, textBrush, pageImageRectangle, sfPageText)
+                    End Using
                     ' ****
                     ' Set new Height (lose header height)
                     ' ****
@@ -164,7 +168,9 @@ Namespace Brarevia.NetPrint
 
                         End Select ' Select Case _pageNumberPosition
 
-                        e.Graphics.DrawString(ResolvePageText(_currentPageNumber, _pageCount), _pageNumberFont, New System.Drawing.SolidBrush(_pageNumberColor), pageImageRectangle, sfPageText)
+                        Using textBrush As New System.Drawing.SolidBrush(_pageNumberColor)
+                            e.Graphics.DrawString(ResolvePageText(_currentPageNumber, _pageCount), _pageNumberFont, textBrush, pageImageRectangle, sfPageText)
+                        End Using
                         ' ****
                         ' Set new Height (lose page number height)
                         ' ****
@@ -198,7 +204,9 @@ Namespace Brarevia.NetPrint
                     ' ****
                     ' Draw Text
                     ' ****
-                    e.Graphics.DrawString(ResolveHeaderText(), _headerFont, New System.Drawing.SolidBrush(_footerColor), pageImageRectangle, sfPageText)
+                    Using textBrush As New System.Drawing.SolidBrush(_footerColor)
+                        e.Graphics.DrawString(ResolveHeaderText(), _headerFont, textBrush, pageImageRectangle, sfPageText)
+                    End Using
                     ' ****
                     ' Set new Height (lose footer height)
                     ' ****
@@ -309,7 +317,9 @@ Namespace Brarevia.NetPrint
                                 sfPageText.LineAlignment = Drawing.StringAlignment.Near
                         End Select ' Select Case _pageNumberPosition
 
-                        e.Graphics.DrawString(ResolvePageText(_currentPageNumber, _pageCount), _pageNumberFont, New System.Drawing.SolidBrush(_pageNumberColor), pageImageRectangle, sfPageText)
+                        Using textBrush As New System.Drawing.SolidBrush(_pageNumberColor)
+                            e.Graphics.DrawString(ResolvePageText(_currentPageNumber, _pageCount), _pageNumberFont, textBrush, pageImageRectangle, sfPageText)
+                        End Using
                         ' ****
                         ' Set new Height (lose page number height)
                         ' ****
@@ -341,7 +351,9 @@ Namespace Brarevia.NetPrint
 
                     End Select ' Select Case _footerPosition
 
-                    e.Graphics.DrawString(ResolveFooterText(), _captionFont, New System.Drawing.SolidBrush(_footerColor2), pageImageRectangle, sfPageText)
+                    Using textBrush As New System.Drawing.SolidBrush(_footerColor2)
+                        e.Graphics.DrawString(ResolveFooterText(), _captionFont, textBrush, pageImageRectangle, sfPageText)
+                    End Using
                     ' ****
                     ' Set new Height (lose header height)
                     ' ****
@@ -367,7 +379,9 @@ Namespace Brarevia.NetPrint
 
                         End Select ' Select Case _pageNumberPosition
 
-                        e.Graphics.DrawString(ResolvePageText(_currentPageNumber, _pageCount), _pageNumberFont, New System.Drawing.SolidBrush(_pageNumberColor), pageImageRectangle, sfPageText)
+                        Using textBrush As New System.Drawing.SolidBrush(_pageNumberColor)
+                            e.Graphics.DrawString(ResolvePageText(_currentPageNumber, _pageCount), _pageNumberFont, textBrush, pageImageRectangle, sfPageText)
+                        End Using
                         ' ****
                         ' Set new Height (lose page number height)
                         ' ****
@@ -398,7 +412,9 @@ Namespace Brarevia.NetPrint
 
                     End Select ' Select Case _footerPosition2
 
-                    e.Graphics.DrawString(ResolveHeaderText(), _headerFont, New System.Drawing.SolidBrush(_footerColor), pageImageRectangle, sfPageText)
+                    Using textBrush As New System.Drawing.SolidBrush(_footerColor)
+                        e.Graphics.DrawString(ResolveHeaderText(), _headerFont, textBrush, pageImageRectangle, sfPageText)
+                    End Using
                     ' ****
                     ' Set new Height (lose footer height)
                     ' ****
