@@ -41,7 +41,7 @@ Public Class ListTreeImageJobsTest
                     Assert.Equal(host.Preview.PrinterSettings.MaximumPage, pages.Length)
                     Dim first As New Bitmap(pages(0))
                     Assert.True(WindowAndTextJobsTest.Inked(first, New Rectangle(47, 57, 40, 10)), "column header")
-                    ' Each text prints in its own cell, and the subitem row 3 lacks prints blank.
+                    ' Each text prints in its own cell; row 3 has no subitem, so its Value cell prints blank.
                     Assert.False(WindowAndTextJobsTest.Inked(first, New Rectangle(0, 0, first.Width, 55)), "text above the header")
                     Dim header As Integer = CInt(view.Font.Height * 1.2)
                     Dim row As Integer = view.GetItemRect(0).Height
