@@ -8,25 +8,25 @@ Namespace Brarevia.NetPrint
             Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(PrintPreview))
             Me.MainToolStrip = New System.Windows.Forms.ToolStrip
             Me.PrintButton = New System.Windows.Forms.ToolStripButton
-            Me.CloseButton2 = New System.Windows.Forms.ToolStripButton
-            Me.FirstSeparator = New System.Windows.Forms.ToolStripSeparator
             Me.PageSetupButton = New System.Windows.Forms.ToolStripButton
+            Me.FirstSeparator = New System.Windows.Forms.ToolStripSeparator
+            Me.ZoomOutButton = New System.Windows.Forms.ToolStripButton
             Me.ZoomComboBox = New System.Windows.Forms.ToolStripComboBox
-            Me.PrintPreviewButton = New System.Windows.Forms.ToolStripButton
+            Me.ZoomInButton = New System.Windows.Forms.ToolStripButton
             Me.SecondSeparator = New System.Windows.Forms.ToolStripSeparator
-            Me.CloseButton = New System.Windows.Forms.ToolStripButton
+            Me.OnePageButton = New System.Windows.Forms.ToolStripButton
             Me.MultiplePagesButton = New System.Windows.Forms.ToolStripDropDownButton
-            Me.FileMenuItem = New System.Windows.Forms.ToolStripMenuItem
-            Me.PrintMenuItem = New System.Windows.Forms.ToolStripMenuItem
+            Me.TwoPagesMenuItem = New System.Windows.Forms.ToolStripMenuItem
+            Me.ThreePagesMenuItem = New System.Windows.Forms.ToolStripMenuItem
             Me.FourPagesMenuItem = New System.Windows.Forms.ToolStripMenuItem
-            Me.CloseMenuItem = New System.Windows.Forms.ToolStripMenuItem
+            Me.SixPagesMenuItem = New System.Windows.Forms.ToolStripMenuItem
             Me.ThirdSeparator = New System.Windows.Forms.ToolStripSeparator
             Me.FirstPageButton = New System.Windows.Forms.ToolStripButton
-            Me.PageSetupToolStripButton = New System.Windows.Forms.ToolStripButton
+            Me.PreviousPageButton = New System.Windows.Forms.ToolStripButton
             Me.PageLabel = New System.Windows.Forms.ToolStripLabel
             Me.NextPageButton = New System.Windows.Forms.ToolStripButton
             Me.LastPageButton = New System.Windows.Forms.ToolStripButton
-            Me.ToolbarSeparator = New System.Windows.Forms.ToolStripSeparator
+            Me.FourthSeparator = New System.Windows.Forms.ToolStripSeparator
             Me.PrintOptionsDialog = New System.Windows.Forms.PrintDialog
             Me.Document = New System.Drawing.Printing.PrintDocument
             Me.PreviewControl = New System.Windows.Forms.PrintPreviewControl
@@ -36,7 +36,7 @@ Namespace Brarevia.NetPrint
             '
             'ToolStrip2
             '
-            Me.MainToolStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.PrintButton, Me.CloseButton2, Me.FirstSeparator, Me.PageSetupButton, Me.ZoomComboBox, Me.PrintPreviewButton, Me.SecondSeparator, Me.CloseButton, Me.MultiplePagesButton, Me.ThirdSeparator, Me.FirstPageButton, Me.PageSetupToolStripButton, Me.PageLabel, Me.NextPageButton, Me.LastPageButton, Me.ToolbarSeparator})
+            Me.MainToolStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.PrintButton, Me.PageSetupButton, Me.FirstSeparator, Me.ZoomOutButton, Me.ZoomComboBox, Me.ZoomInButton, Me.SecondSeparator, Me.OnePageButton, Me.MultiplePagesButton, Me.ThirdSeparator, Me.FirstPageButton, Me.PreviousPageButton, Me.PageLabel, Me.NextPageButton, Me.LastPageButton, Me.FourthSeparator})
             Me.MainToolStrip.Location = New System.Drawing.Point(0, 0)
             Me.MainToolStrip.Name = "ToolStrip2"
             Me.MainToolStrip.Size = New System.Drawing.Size(638, 25)
@@ -52,13 +52,13 @@ Namespace Brarevia.NetPrint
             '
             'btnSetup
             '
-            Me.CloseButton2.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
-            Me.CloseButton2.Image = CType(resources.GetObject("btnSetup.Image"), System.Drawing.Image)
-            Me.CloseButton2.ImageTransparentColor = System.Drawing.Color.Magenta
-            Me.CloseButton2.Name = "btnSetup"
-            Me.CloseButton2.Size = New System.Drawing.Size(23, 22)
-            Me.CloseButton2.Text = "toolStripButton5"
-            Me.CloseButton2.ToolTipText = "Page setup  ... (Ctrl+S)"
+            Me.PageSetupButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+            Me.PageSetupButton.Image = CType(resources.GetObject("btnSetup.Image"), System.Drawing.Image)
+            Me.PageSetupButton.ImageTransparentColor = System.Drawing.Color.Magenta
+            Me.PageSetupButton.Name = "btnSetup"
+            Me.PageSetupButton.Size = New System.Drawing.Size(23, 22)
+            Me.PageSetupButton.Text = "toolStripButton5"
+            Me.PageSetupButton.ToolTipText = "Page setup  ... (Ctrl+S)"
             '
             'header5
             '
@@ -67,11 +67,11 @@ Namespace Brarevia.NetPrint
             '
             'btnHeader
             '
-            Me.PageSetupButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
-            Me.PageSetupButton.Image = CType(resources.GetObject("btnHeader.Image"), System.Drawing.Image)
-            Me.PageSetupButton.Name = "btnHeader"
-            Me.PageSetupButton.Size = New System.Drawing.Size(23, 22)
-            Me.PageSetupButton.ToolTipText = "Page header ... (Ctrl+H)"
+            Me.ZoomOutButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+            Me.ZoomOutButton.Image = CType(resources.GetObject("btnHeader.Image"), System.Drawing.Image)
+            Me.ZoomOutButton.Name = "btnHeader"
+            Me.ZoomOutButton.Size = New System.Drawing.Size(23, 22)
+            Me.ZoomOutButton.ToolTipText = "Page header ... (Ctrl+H)"
             '
             'cbbZoom
             '
@@ -84,11 +84,11 @@ Namespace Brarevia.NetPrint
             '
             'btnZoomOut
             '
-            Me.PrintPreviewButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
-            Me.PrintPreviewButton.Image = CType(resources.GetObject("btnZoomOut.Image"), System.Drawing.Image)
-            Me.PrintPreviewButton.Name = "btnZoomOut"
-            Me.PrintPreviewButton.Size = New System.Drawing.Size(23, 22)
-            Me.PrintPreviewButton.ToolTipText = "Zoom Out ... (Ctrl++)"
+            Me.ZoomInButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+            Me.ZoomInButton.Image = CType(resources.GetObject("btnZoomOut.Image"), System.Drawing.Image)
+            Me.ZoomInButton.Name = "btnZoomOut"
+            Me.ZoomInButton.Size = New System.Drawing.Size(23, 22)
+            Me.ZoomInButton.ToolTipText = "Zoom Out ... (Ctrl++)"
             '
             'header13
             '
@@ -97,16 +97,16 @@ Namespace Brarevia.NetPrint
             '
             'btnPrevPage
             '
-            Me.CloseButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
-            Me.CloseButton.Image = CType(resources.GetObject("btnPrevPage.Image"), System.Drawing.Image)
-            Me.CloseButton.Name = "btnPrevPage"
-            Me.CloseButton.Size = New System.Drawing.Size(23, 22)
-            Me.CloseButton.ToolTipText = "Previous page ... (PgUp)"
+            Me.OnePageButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+            Me.OnePageButton.Image = CType(resources.GetObject("btnPrevPage.Image"), System.Drawing.Image)
+            Me.OnePageButton.Name = "btnPrevPage"
+            Me.OnePageButton.Size = New System.Drawing.Size(23, 22)
+            Me.OnePageButton.ToolTipText = "Previous page ... (PgUp)"
             '
             'ToolStripDropDownButton1
             '
             Me.MultiplePagesButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
-            Me.MultiplePagesButton.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.FileMenuItem, Me.PrintMenuItem, Me.FourPagesMenuItem, Me.CloseMenuItem})
+            Me.MultiplePagesButton.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.TwoPagesMenuItem, Me.ThreePagesMenuItem, Me.FourPagesMenuItem, Me.SixPagesMenuItem})
             Me.MultiplePagesButton.Image = CType(resources.GetObject("btnDoc.Image"), System.Drawing.Image)
             Me.MultiplePagesButton.Name = "btnDoc"
             Me.MultiplePagesButton.Size = New System.Drawing.Size(29, 22)
@@ -114,17 +114,17 @@ Namespace Brarevia.NetPrint
             '
             'tsmi2Up
             '
-            Me.FileMenuItem.Name = "tsmi2Up"
-            Me.FileMenuItem.Size = New System.Drawing.Size(145, 22)
-            Me.FileMenuItem.Text = "Two Up"
-            Me.FileMenuItem.ToolTipText = "Two Up"
+            Me.TwoPagesMenuItem.Name = "tsmi2Up"
+            Me.TwoPagesMenuItem.Size = New System.Drawing.Size(145, 22)
+            Me.TwoPagesMenuItem.Text = "Two Up"
+            Me.TwoPagesMenuItem.ToolTipText = "Two Up"
             '
             'tsmVerticalScroll
             '
-            Me.PrintMenuItem.Name = "tsmVerticalScroll"
-            Me.PrintMenuItem.Size = New System.Drawing.Size(145, 22)
-            Me.PrintMenuItem.Text = "Vertical Scroll"
-            Me.PrintMenuItem.ToolTipText = "Vertical Scroll"
+            Me.ThreePagesMenuItem.Name = "tsmVerticalScroll"
+            Me.ThreePagesMenuItem.Size = New System.Drawing.Size(145, 22)
+            Me.ThreePagesMenuItem.Text = "Vertical Scroll"
+            Me.ThreePagesMenuItem.ToolTipText = "Vertical Scroll"
             '
             'tsmContinuous
             '
@@ -135,10 +135,10 @@ Namespace Brarevia.NetPrint
             '
             'tsmFacing
             '
-            Me.CloseMenuItem.Name = "tsmFacing"
-            Me.CloseMenuItem.Size = New System.Drawing.Size(145, 22)
-            Me.CloseMenuItem.Text = "Facing"
-            Me.CloseMenuItem.ToolTipText = "Facing"
+            Me.SixPagesMenuItem.Name = "tsmFacing"
+            Me.SixPagesMenuItem.Size = New System.Drawing.Size(145, 22)
+            Me.SixPagesMenuItem.Text = "Facing"
+            Me.SixPagesMenuItem.ToolTipText = "Facing"
             '
             'header16
             '
@@ -155,11 +155,11 @@ Namespace Brarevia.NetPrint
             '
             'btnFirstPage
             '
-            Me.PageSetupToolStripButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
-            Me.PageSetupToolStripButton.Image = CType(resources.GetObject("btnFirstPage.Image"), System.Drawing.Image)
-            Me.PageSetupToolStripButton.Name = "btnFirstPage"
-            Me.PageSetupToolStripButton.Size = New System.Drawing.Size(23, 22)
-            Me.PageSetupToolStripButton.ToolTipText = "Go to frist page"
+            Me.PreviousPageButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+            Me.PreviousPageButton.Image = CType(resources.GetObject("btnFirstPage.Image"), System.Drawing.Image)
+            Me.PreviousPageButton.Name = "btnFirstPage"
+            Me.PreviousPageButton.Size = New System.Drawing.Size(23, 22)
+            Me.PreviousPageButton.ToolTipText = "Go to frist page"
             '
             'ToolStripLabel2
             '
@@ -187,8 +187,8 @@ Namespace Brarevia.NetPrint
             '
             'header20
             '
-            Me.ToolbarSeparator.Name = "header20"
-            Me.ToolbarSeparator.Size = New System.Drawing.Size(6, 25)
+            Me.FourthSeparator.Name = "header20"
+            Me.FourthSeparator.Size = New System.Drawing.Size(6, 25)
             '
             'PrintDialog1
             '
@@ -233,14 +233,14 @@ Namespace Brarevia.NetPrint
         Friend WithEvents MainToolStrip As ToolStrip
         Friend WithEvents PrintButton As ToolStripButton
         Friend WithEvents FirstSeparator As ToolStripSeparator
-        Friend WithEvents PageSetupButton As ToolStripButton
+        Friend WithEvents ZoomOutButton As ToolStripButton
         Friend WithEvents ZoomComboBox As ToolStripComboBox
-        Friend WithEvents PrintPreviewButton As ToolStripButton
+        Friend WithEvents ZoomInButton As ToolStripButton
         Friend WithEvents SecondSeparator As ToolStripSeparator
         ''' <summary>
         ''' Carries the "Previous page ... (PgUp)" tooltip and runtime Name "btnPrevPage".
         ''' </summary>
-        Friend WithEvents CloseButton As ToolStripButton
+        Friend WithEvents OnePageButton As ToolStripButton
         Friend WithEvents ThirdSeparator As ToolStripSeparator
 #End Region
 

@@ -13,20 +13,20 @@ Partial Public Class PrintPreview
 #Region " Windows Form Designer generated code "
 
     Friend WithEvents FirstPageButton As System.Windows.Forms.ToolStripButton
-    Friend WithEvents PageSetupToolStripButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents PreviousPageButton As System.Windows.Forms.ToolStripButton
     Friend WithEvents PageLabel As System.Windows.Forms.ToolStripLabel
     Friend WithEvents NextPageButton As System.Windows.Forms.ToolStripButton
     Friend WithEvents LastPageButton As System.Windows.Forms.ToolStripButton
-    Friend WithEvents ToolbarSeparator As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents FourthSeparator As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents PrintOptionsDialog As System.Windows.Forms.PrintDialog
     Friend WithEvents Document As System.Drawing.Printing.PrintDocument
     Friend WithEvents PreviewControl As System.Windows.Forms.PrintPreviewControl
     Friend WithEvents MultiplePagesButton As System.Windows.Forms.ToolStripDropDownButton
-    Friend WithEvents FileMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents PrintMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TwoPagesMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ThreePagesMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents FourPagesMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents CloseMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents CloseButton2 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents SixPagesMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PageSetupButton As System.Windows.Forms.ToolStripButton
     Friend WithEvents PageSetup As System.Windows.Forms.PageSetupDialog
 #End Region
 

@@ -119,13 +119,13 @@ Partial Public Class PrintPreview
 
 
     ' One page view
-    Private Sub SetLayoutOneByOne(sender As Object, e As EventArgs) Handles CloseButton.Click
+    Private Sub SetLayoutOneByOne(sender As Object, e As EventArgs) Handles OnePageButton.Click
         PreviewControl.Rows = 1
         PreviewControl.Columns = 1
         PreviewControl.Focus()
     End Sub
 
-    Private Sub ShowPageSetup(sender As Object, e As EventArgs) Handles CloseButton2.Click
+    Private Sub ShowPageSetup(sender As Object, e As EventArgs) Handles PageSetupButton.Click
         Dim ret As DialogResult = PageSetup.ShowDialog
         If (ret = DialogResult.OK) Then
 
@@ -145,7 +145,7 @@ Partial Public Class PrintPreview
         End If
     End Sub
 
-    Private Sub GoToPreviousPage(sender As Object, e As EventArgs) Handles PageSetupToolStripButton.Click
+    Private Sub GoToPreviousPage(sender As Object, e As EventArgs) Handles PreviousPageButton.Click
         ' Paging stops at the first page instead of going below zero.
         If (PreviewControl.StartPage > 0) Then
             PreviewControl.StartPage -= 1
@@ -223,27 +223,27 @@ Partial Public Class PrintPreview
     End Sub
 
     ' One page by n pages view
-    Private Sub SetLayoutTwoByThree(sender As Object, e As EventArgs) Handles CloseMenuItem.Click
+    Private Sub SetLayoutTwoByThree(sender As Object, e As EventArgs) Handles SixPagesMenuItem.Click
         PreviewControl.Rows = 2
         PreviewControl.Columns = 3
         PreviewControl.Focus()
     End Sub
 
     ' One page by n pages view
-    Private Sub SetLayoutOneByThree(sender As Object, e As EventArgs) Handles PrintMenuItem.Click
+    Private Sub SetLayoutOneByThree(sender As Object, e As EventArgs) Handles ThreePagesMenuItem.Click
         PreviewControl.Rows = 1
         PreviewControl.Columns = 3
         PreviewControl.Focus()
     End Sub
 
     ' One page by n pages view
-    Private Sub SetLayoutOneByTwo(sender As Object, e As EventArgs) Handles FileMenuItem.Click
+    Private Sub SetLayoutOneByTwo(sender As Object, e As EventArgs) Handles TwoPagesMenuItem.Click
         PreviewControl.Rows = 1
         PreviewControl.Columns = 2
         PreviewControl.Focus()
     End Sub
 
-    Private Sub ZoomIn(sender As Object, e As EventArgs) Handles PrintPreviewButton.Click
+    Private Sub ZoomIn(sender As Object, e As EventArgs) Handles ZoomInButton.Click
         ' The zoom steps one entry down the list and stays on the last entry at the end. The list
         ' order set in HandleLoad therefore decides the step sizes.
         Dim iSelectedIndex As Integer = ZoomComboBox.SelectedIndex + 1
@@ -254,7 +254,7 @@ Partial Public Class PrintPreview
         PreviewControl.Focus()
     End Sub
 
-    Private Sub ZoomOut(sender As Object, e As EventArgs) Handles PageSetupButton.Click
+    Private Sub ZoomOut(sender As Object, e As EventArgs) Handles ZoomOutButton.Click
         ' The zoom steps one entry up the list and stays on index 0 at the start.
         Dim iSelectedIndex As Integer = ZoomComboBox.SelectedIndex - 1
         If (iSelectedIndex < 0) Then
@@ -419,15 +419,15 @@ Partial Public Class PrintPreview
 #Region " Preview Key Event "
 
     ' Used for detect key pressed for zoom in/out instead multistep system 
-    Private Sub HandleKeyDown(sender As Object, e As KeyEventArgs) Handles PreviewControl.KeyUp
+    Private Sub HandlePreviewKeyUp(sender As Object, e As KeyEventArgs) Handles PreviewControl.KeyUp
         ' Only the numeric keypad plus and minus keys, pressed with no modifier, change the zoom.
         If e.Alt <> True Then
             If e.Control <> True Then
                 If e.Shift <> True Then
                     If e.KeyCode = Keys.Add Then
-                        ZoomIn(PrintPreviewButton, System.EventArgs.Empty)
+                        ZoomIn(ZoomInButton, System.EventArgs.Empty)
                     ElseIf (e.KeyCode = Keys.Subtract) Then
-                        ZoomOut(PageSetupButton, System.EventArgs.Empty)
+                        ZoomOut(ZoomOutButton, System.EventArgs.Empty)
                     End If
                 End If
             End If
@@ -439,11 +439,11 @@ Partial Public Class PrintPreview
     ''' <summary>
     ''' Resources are released when the control is disposed.
     ''' </summary>
-    Private Sub HandleRefresh(sender As Object, e As EventArgs) Handles Me.Disposed
+    Private Sub HandleDisposed(sender As Object, e As EventArgs) Handles Me.Disposed
         ReleaseResources()
     End Sub
 
-    Private Sub HandleKeyUp(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+    Private Sub HandleKeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
     End Sub
 
 #End Region

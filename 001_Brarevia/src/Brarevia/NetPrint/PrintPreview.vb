@@ -17,31 +17,6 @@ Partial Public Class PrintPreview
 	'Required by the Windows.Forms Form Designer
 	Private _components As System.ComponentModel.IContainer
 
-	Friend WithEvents tspMain As System.Windows.Forms.ToolStrip
-	Friend WithEvents btnPrint As System.Windows.Forms.ToolStripButton
-	Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
-	Friend WithEvents btnZoomPrev As System.Windows.Forms.ToolStripButton
-	Friend WithEvents cmbZoom As System.Windows.Forms.ToolStripComboBox
-	Friend WithEvents btnZoomNext As System.Windows.Forms.ToolStripButton
-	Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
-	Friend WithEvents btnOnePage As System.Windows.Forms.ToolStripButton
-	Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
-	Friend WithEvents btnFirst As System.Windows.Forms.ToolStripButton
-	Friend WithEvents btnPrev As System.Windows.Forms.ToolStripButton
-	Friend WithEvents lblPage As System.Windows.Forms.ToolStripLabel
-	Friend WithEvents btnNext As System.Windows.Forms.ToolStripButton
-	Friend WithEvents btnLast As System.Windows.Forms.ToolStripButton
-	Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
-	Friend WithEvents m_PrinterSetupDialog As System.Windows.Forms.PrintDialog
-	Friend WithEvents m_Document As System.Drawing.Printing.PrintDocument
-	Friend WithEvents m_PrintPreview As System.Windows.Forms.PrintPreviewControl
-	Friend WithEvents btnMultiplePages As System.Windows.Forms.ToolStripDropDownButton
-	Friend WithEvents btnTwoPages As System.Windows.Forms.ToolStripMenuItem
-	Friend WithEvents btnThreePages As System.Windows.Forms.ToolStripMenuItem
-	Friend WithEvents btnFourPages As System.Windows.Forms.ToolStripMenuItem
-	Friend WithEvents btnSixPages As System.Windows.Forms.ToolStripMenuItem
-	Friend WithEvents btnPage As System.Windows.Forms.ToolStripButton
-	Friend WithEvents m_PageSetupDialog As System.Windows.Forms.PageSetupDialog
 #End Region
 
 #Region "Consts"
