@@ -77,7 +77,7 @@ Namespace Brarevia.NetPrint
                 ' ****
                 ' Handle PageNumber Positioning
                 ' ****
-                If _autoZoom = True Then
+                If _showPageNumbers = True Then
                     If _pageNumberPosition = PageNumberPositionEnum.pnpTopLeft OrElse _pageNumberPosition = PageNumberPositionEnum.pnpTopCenter OrElse _pageNumberPosition = PageNumberPositionEnum.pnpTopRight Then
                         ' sfPageText is shared by every section; if the position matches no case,
                         ' the alignment left by the previous section is used.
@@ -106,19 +106,19 @@ Namespace Brarevia.NetPrint
                         ' ****
                         ' Set new Height (lose page number height)
                         ' ****
-                        pageImageRectangle.Y += _footerHeight
-                        pageImageRectangle.Height -= _footerHeight
+                        pageImageRectangle.Y += _pageNumberHeight
+                        pageImageRectangle.Height -= _pageNumberHeight
                     End If ' If _pageNumberPosition pnpTopCenter
-                End If ' If _autoZoom
+                End If ' If _showPageNumbers
 
                 ' ****
                 ' Handle Header text and formatting and output
                 ' ****
-                If _captionText IsNot "" Then
+                If _headerText IsNot "" Then
                     ' ****
                     ' Set horizonal formatting
                     ' ****
-                    Select Case _footerPosition
+                    Select Case _headerPosition
 
                         Case PrintPreview.HeaderFooterPositionEnum.hfpLeft
                             sfPageText.Alignment = Drawing.StringAlignment.Near
@@ -132,25 +132,25 @@ Namespace Brarevia.NetPrint
                             sfPageText.Alignment = Drawing.StringAlignment.Far
                             sfPageText.LineAlignment = Drawing.StringAlignment.Near
 
-                    End Select ' Select Case _footerPosition
+                    End Select ' Select Case _headerPosition
 
                     ' ****
                     ' Draw Text
                     ' ****
-                    Using textBrush As New System.Drawing.SolidBrush(_footerColor2)
-                        e.Graphics.DrawString(ResolveFooterText(), _captionFont, textBrush, pageImageRectangle, sfPageText)
+                    Using textBrush As New System.Drawing.SolidBrush(_headerColor)
+                        e.Graphics.DrawString(ResolveHeaderText(), _headerFont, textBrush, pageImageRectangle, sfPageText)
                     End Using
                     ' ****
                     ' Set new Height (lose header height)
                     ' ****
-                    pageImageRectangle.Y += _captionHeight
-                    pageImageRectangle.Height -= _captionHeight
-                End If ' If _captionText
+                    pageImageRectangle.Y += _headerHeight
+                    pageImageRectangle.Height -= _headerHeight
+                End If ' If _headerText
 
                 ' ****
                 ' Handle PageNumber Positioning
                 ' ****
-                If _autoZoom = True Then
+                If _showPageNumbers = True Then
                     If _pageNumberPosition = PageNumberPositionEnum.pnpBottomLeft OrElse _pageNumberPosition = PageNumberPositionEnum.pnpBottomCenter OrElse _pageNumberPosition = PageNumberPositionEnum.pnpBottomRight Then
                         Select Case _pageNumberPosition
 
@@ -174,18 +174,18 @@ Namespace Brarevia.NetPrint
                         ' ****
                         ' Set new Height (lose page number height)
                         ' ****
-                        pageImageRectangle.Height -= _footerHeight
+                        pageImageRectangle.Height -= _pageNumberHeight
                     End If ' If _pageNumberPosition pnpBottomCenter
-                End If ' If _autoZoom
+                End If ' If _showPageNumbers
 
                 ' ****
                 ' Handle Footer text and formatting and output
                 ' ****
-                If _footerText2 IsNot "" Then
+                If _footerText IsNot "" Then
                     ' ****
                     ' Set horizonal formatting
                     ' ****
-                    Select Case _footerPosition2
+                    Select Case _footerPosition
 
                         Case PrintPreview.HeaderFooterPositionEnum.hfpLeft
                             sfPageText.Alignment = Drawing.StringAlignment.Near
@@ -199,19 +199,19 @@ Namespace Brarevia.NetPrint
                             sfPageText.Alignment = Drawing.StringAlignment.Far
                             sfPageText.LineAlignment = Drawing.StringAlignment.Far
 
-                    End Select ' Select Case _footerPosition2
+                    End Select ' Select Case _footerPosition
 
                     ' ****
                     ' Draw Text
                     ' ****
                     Using textBrush As New System.Drawing.SolidBrush(_footerColor)
-                        e.Graphics.DrawString(ResolveHeaderText(), _headerFont, textBrush, pageImageRectangle, sfPageText)
+                        e.Graphics.DrawString(ResolveFooterText(), _footerFont, textBrush, pageImageRectangle, sfPageText)
                     End Using
                     ' ****
                     ' Set new Height (lose footer height)
                     ' ****
-                    pageImageRectangle.Height -= _footerHeight2
-                End If ' If _footerText2
+                    pageImageRectangle.Height -= _footerHeight
+                End If ' If _footerText
 
                 ' ****
                 ' Now reset our margin bounds
@@ -300,7 +300,7 @@ Namespace Brarevia.NetPrint
                 ' ****
                 ' Handle PageNumber Positioning
                 ' ****
-                If _autoZoom = True Then
+                If _showPageNumbers = True Then
                     If _pageNumberPosition = PageNumberPositionEnum.pnpTopLeft OrElse _pageNumberPosition = PageNumberPositionEnum.pnpTopCenter OrElse _pageNumberPosition = PageNumberPositionEnum.pnpTopRight Then
                         Select Case _pageNumberPosition
 
@@ -323,19 +323,19 @@ Namespace Brarevia.NetPrint
                         ' ****
                         ' Set new Height (lose page number height)
                         ' ****
-                        pageImageRectangle.Y += _footerHeight
-                        pageImageRectangle.Height -= _footerHeight
+                        pageImageRectangle.Y += _pageNumberHeight
+                        pageImageRectangle.Height -= _pageNumberHeight
                     End If ' If _pageNumberPosition pnpTopCenter
-                End If ' if _autoZoom
+                End If ' if _showPageNumbers
 
                 ' ****
                 ' Handle Header text and formatting and output
                 ' ****
-                If _captionText IsNot "" Then
+                If _headerText IsNot "" Then
                     ' ****
                     ' Set horizonal formatting
                     ' ****
-                    Select Case _footerPosition
+                    Select Case _headerPosition
 
                         Case PrintPreview.HeaderFooterPositionEnum.hfpLeft
                             sfPageText.Alignment = Drawing.StringAlignment.Near
@@ -349,19 +349,19 @@ Namespace Brarevia.NetPrint
                             sfPageText.Alignment = Drawing.StringAlignment.Far
                             sfPageText.LineAlignment = Drawing.StringAlignment.Near
 
-                    End Select ' Select Case _footerPosition
+                    End Select ' Select Case _headerPosition
 
-                    Using textBrush As New System.Drawing.SolidBrush(_footerColor2)
-                        e.Graphics.DrawString(ResolveFooterText(), _captionFont, textBrush, pageImageRectangle, sfPageText)
+                    Using textBrush As New System.Drawing.SolidBrush(_headerColor)
+                        e.Graphics.DrawString(ResolveHeaderText(), _headerFont, textBrush, pageImageRectangle, sfPageText)
                     End Using
                     ' ****
                     ' Set new Height (lose header height)
                     ' ****
-                    pageImageRectangle.Y += _captionHeight
-                    pageImageRectangle.Height -= _captionHeight
-                End If ' If _captionText
+                    pageImageRectangle.Y += _headerHeight
+                    pageImageRectangle.Height -= _headerHeight
+                End If ' If _headerText
 
-                If _autoZoom = True Then
+                If _showPageNumbers = True Then
                     If _pageNumberPosition = PageNumberPositionEnum.pnpBottomLeft OrElse _pageNumberPosition = PageNumberPositionEnum.pnpBottomCenter OrElse _pageNumberPosition = PageNumberPositionEnum.pnpBottomRight Then
                         Select Case _pageNumberPosition
 
@@ -385,18 +385,18 @@ Namespace Brarevia.NetPrint
                         ' ****
                         ' Set new Height (lose page number height)
                         ' ****
-                        pageImageRectangle.Height -= _footerHeight
+                        pageImageRectangle.Height -= _pageNumberHeight
                     End If ' If _pageNumberPosition pnpBottomCenter
-                End If ' If _autoZoom
+                End If ' If _showPageNumbers
 
                 ' ****
                 ' Handle Footer text and formatting and output
                 ' ****
-                If _footerText2 IsNot "" Then
+                If _footerText IsNot "" Then
                     ' ****
                     ' Set horizonal formatting
                     ' ****
-                    Select Case _footerPosition2
+                    Select Case _footerPosition
 
                         Case PrintPreview.HeaderFooterPositionEnum.hfpLeft
                             sfPageText.Alignment = Drawing.StringAlignment.Near
@@ -410,16 +410,16 @@ Namespace Brarevia.NetPrint
                             sfPageText.Alignment = Drawing.StringAlignment.Far
                             sfPageText.LineAlignment = Drawing.StringAlignment.Far
 
-                    End Select ' Select Case _footerPosition2
+                    End Select ' Select Case _footerPosition
 
                     Using textBrush As New System.Drawing.SolidBrush(_footerColor)
-                        e.Graphics.DrawString(ResolveHeaderText(), _headerFont, textBrush, pageImageRectangle, sfPageText)
+                        e.Graphics.DrawString(ResolveFooterText(), _footerFont, textBrush, pageImageRectangle, sfPageText)
                     End Using
                     ' ****
                     ' Set new Height (lose footer height)
                     ' ****
-                    pageImageRectangle.Height -= _footerHeight2
-                End If ' If _footerText2
+                    pageImageRectangle.Height -= _footerHeight
+                End If ' If _footerText
 
                 ' ****
                 ' Now reset our margin bounds

@@ -16,9 +16,9 @@ Namespace Brarevia.NetPrint
     Private Sub PrintPages(ByVal maxPages As Integer)
       Dim page_numbers As Integer = 0
 
-      Dim headerHeight As Integer
       Dim footerHeight As Integer
-      Dim pageNumberTextHeight As Integer
+      Dim pageNumberHeight As Integer
+      Dim headerHeight As Integer
       Dim controlWidth As Integer
       Dim controlHeight As Integer
       Dim rowsHeight As Integer
@@ -53,22 +53,22 @@ Namespace Brarevia.NetPrint
         defaultPageSetting = Nothing
 
         'Find out text vertical height considering the fonts used in header, footer and page number strings
-        pageNumberTextHeight = CInt(picg.MeasureString(Me.PageHeaderText, Me.PageHeaderFont).Height)
-        headerHeight = CInt(picg.MeasureString(Me.PageFooterText, Me.PageFooterFont).Height)
-        footerHeight = CInt(picg.MeasureString(Me.PageNumberText, Me.PageNumberFont).Height)
+        headerHeight = CInt(picg.MeasureString(Me.PageHeaderText, Me.PageHeaderFont).Height)
+        footerHeight = CInt(picg.MeasureString(Me.PageFooterText, Me.PageFooterFont).Height)
+        pageNumberHeight = CInt(picg.MeasureString(Me.PageNumberText, Me.PageNumberFont).Height)
 
         'We arbitrarily set a PrintArea only for RichTextBox
         If TypeOf (Me._contentControl) Is System.Windows.Forms.RichTextBox Then
           Dim defaultPageSettings As PageSettings = Me.Document.DefaultPageSettings
           area.X = defaultPageSettings.Bounds.X + defaultPageSettings.Margins.Left
           area.Y = defaultPageSettings.Bounds.Y + defaultPageSettings.Margins.Top
-          area.Y += pageNumberTextHeight
+          area.Y += headerHeight
           area.Width = defaultPageSettings.Bounds.Width - (defaultPageSettings.Margins.Left + defaultPageSettings.Margins.Right)
           area.Height = defaultPageSettings.Bounds.Height - (defaultPageSettings.Margins.Top + defaultPageSettings.Margins.Bottom)
           ' The result excludes the margins, the page header text height (shifted off the top) and
           ' the page footer text height. For example, a page 1100 high with 100 top and bottom
           ' margins and two 13-high texts leaves 900 - 26 = 874.
-          area.Height -= (headerHeight + pageNumberTextHeight)
+          area.Height -= (footerHeight + headerHeight)
           defaultPageSettings = Nothing
 
           ' This second Graphics from picf is disposed in the Finally block together with the
@@ -153,19 +153,19 @@ Namespace Brarevia.NetPrint
             Me._headerPadding = 0
 
             'Remove page footer height and page number text height from the available area
-            If Me._autoZoom = True Then
-              ' The page number text height is reserved only when _autoZoom is True.
-              controlHeight -= footerHeight
+            If Me._showPageNumbers = True Then
+              ' The page number text height is reserved only when page numbers are shown.
+              controlHeight -= pageNumberHeight
             End If
 
-            ' Reserves the measured page header text height, stored in pageNumberTextHeight.
+            ' Reserves the measured page header text height.
             If Me.PageHeaderText IsNot "" Then
-              controlHeight -= pageNumberTextHeight
+              controlHeight -= headerHeight
             End If
 
-            ' Reserves the measured page footer text height, stored in headerHeight.
+            ' Reserves the measured page footer text height.
             If Me.PageFooterText IsNot "" Then
-              controlHeight -= headerHeight
+              controlHeight -= footerHeight
             End If
 
             'If there is the header, then decrease the available height by the header's height
@@ -259,11 +259,10 @@ Namespace Brarevia.NetPrint
     DefaultValue(GetType(Drawing.Font), "Microsoft Sans Serif; 8,25pt")> _
     Public Property PageFooterFont() As Font
       Get
-        ' Backed by _headerFont; PageHeaderFont uses _captionFont.
-        Return Me._headerFont
+        Return Me._footerFont
       End Get
       Set(ByVal Value As Drawing.Font)
-        Me._headerFont = Value
+        Me._footerFont = Value
       End Set
     End Property
 
@@ -271,59 +270,6 @@ Namespace Brarevia.NetPrint
     Description("The location of the page footer text"), _
     DefaultValue(GetType(HeaderFooterPositionEnum), "hfpCenter")> _
     Public Property PageFooterLocation() As HeaderFooterPositionEnum
-      Get
-        Return Me._footerPosition2
-      End Get
-      Set(ByVal Value As HeaderFooterPositionEnum)
-        Me._footerPosition2 = Value
-      End Set
-    End Property
-
-
-    <Category("NetPrint"), _
-    Description("Text printed at the bottom of each page"), _
-    DefaultValue("Date: %Date% - Time: %Time%")> _
-    Public Property PageFooterText() As String
-      Get
-        Return Me._footerText2
-      End Get
-      Set(ByVal Value As String)
-        Me._footerText2 = Value
-      End Set
-    End Property
-
-
-    <Category("NetPrint"), _
-    Description("The color used to print the page header"), _
-    DefaultValue(GetType(Color), "Black")> _
-    Public Property PageHeaderColor() As Color
-      Get
-        ' Backed by _footerColor2; PageFooterColor uses _footerColor.
-        Return Me._footerColor2
-      End Get
-      Set(ByVal Value As Color)
-        Me._footerColor2 = Value
-      End Set
-    End Property
-
-
-    <Category("NetPrint"),
-    Description("The font used to print the page header"),
-    DefaultValue(GetType(Drawing.Font), "Microsoft Sans Serif; 8,25pt; style=Bold")> _
-    Public Property PageHeaderFont() As Font
-      Get
-        Return Me._captionFont
-      End Get
-      Set(ByVal Value As Drawing.Font)
-        Me._captionFont = Value
-      End Set
-    End Property
-
-
-    <Category("NetPrint"), _
-    Description("The location of the page header text"), _
-    DefaultValue(GetType(HeaderFooterPositionEnum), "hfpCenter")> _
-    Public Property PageHeaderLocation() As HeaderFooterPositionEnum
       Get
         Return Me._footerPosition
       End Get
@@ -334,14 +280,66 @@ Namespace Brarevia.NetPrint
 
 
     <Category("NetPrint"), _
+    Description("Text printed at the bottom of each page"), _
+    DefaultValue("Date: %Date% - Time: %Time%")> _
+    Public Property PageFooterText() As String
+      Get
+        Return Me._footerText
+      End Get
+      Set(ByVal Value As String)
+        Me._footerText = Value
+      End Set
+    End Property
+
+
+    <Category("NetPrint"), _
+    Description("The color used to print the page header"), _
+    DefaultValue(GetType(Color), "Black")> _
+    Public Property PageHeaderColor() As Color
+      Get
+        Return Me._headerColor
+      End Get
+      Set(ByVal Value As Color)
+        Me._headerColor = Value
+      End Set
+    End Property
+
+
+    <Category("NetPrint"),
+    Description("The font used to print the page header"),
+    DefaultValue(GetType(Drawing.Font), "Microsoft Sans Serif; 8,25pt; style=Bold")> _
+    Public Property PageHeaderFont() As Font
+      Get
+        Return Me._headerFont
+      End Get
+      Set(ByVal Value As Drawing.Font)
+        Me._headerFont = Value
+      End Set
+    End Property
+
+
+    <Category("NetPrint"), _
+    Description("The location of the page header text"), _
+    DefaultValue(GetType(HeaderFooterPositionEnum), "hfpCenter")> _
+    Public Property PageHeaderLocation() As HeaderFooterPositionEnum
+      Get
+        Return Me._headerPosition
+      End Get
+      Set(ByVal Value As HeaderFooterPositionEnum)
+        Me._headerPosition = Value
+      End Set
+    End Property
+
+
+    <Category("NetPrint"), _
     Description("Text printed at the top of each page"), _
     DefaultValue("")> _
     Public Property PageHeaderText() As String
       Get
-        Return Me._captionText
+        Return Me._headerText
       End Get
       Set(ByVal Value As String)
-        Me._captionText = Value
+        Me._headerText = Value
       End Set
     End Property
 
@@ -404,11 +402,10 @@ Namespace Brarevia.NetPrint
     DefaultValue("Page %Page% of %Pages%")> _
     Public Property PageNumberText() As String
       Get
-        ' Backed by _footerText; PageFooterText uses _footerText2.
-        Return Me._footerText
+        Return Me._pageNumberText
       End Get
       Set(ByVal Value As String)
-        Me._footerText = Value
+        Me._pageNumberText = Value
       End Set
     End Property
 

@@ -234,31 +234,31 @@ Partial Public Class PrintPreview
 
     ''' <summary>
     ''' Replaces %date% and %time%, case-sensitively, with the current short date and time in the
-    ''' current culture. _footerText2 must not be Nothing.
-    ''' </summary>
-    Private Function ResolveHeaderText() As String
-        Dim sDateText As String = _footerText2
-        sDateText = sDateText.Replace("%date%", FormatDateTime(Now, DateFormat.ShortDate))
-        sDateText = sDateText.Replace("%time%", FormatDateTime(Now, DateFormat.ShortTime))
-        Return sDateText
-    End Function
-
-    ''' <summary>
-    ''' Same placeholders as ResolveHeaderText, applied to _captionText, which must not be Nothing.
+    ''' current culture. _footerText must not be Nothing.
     ''' </summary>
     Private Function ResolveFooterText() As String
-        Dim sDateText As String = _captionText
+        Dim sDateText As String = _footerText
         sDateText = sDateText.Replace("%date%", FormatDateTime(Now, DateFormat.ShortDate))
         sDateText = sDateText.Replace("%time%", FormatDateTime(Now, DateFormat.ShortTime))
         Return sDateText
     End Function
 
     ''' <summary>
-    ''' For example, "Page %page% of %total%" with 3 and 10 gives "Page 3 of 10". _footerText must
+    ''' Same placeholders as ResolveFooterText, applied to _headerText, which must not be Nothing.
+    ''' </summary>
+    Private Function ResolveHeaderText() As String
+        Dim sDateText As String = _headerText
+        sDateText = sDateText.Replace("%date%", FormatDateTime(Now, DateFormat.ShortDate))
+        sDateText = sDateText.Replace("%time%", FormatDateTime(Now, DateFormat.ShortTime))
+        Return sDateText
+    End Function
+
+    ''' <summary>
+    ''' For example, "Page %page% of %total%" with 3 and 10 gives "Page 3 of 10". _pageNumberText must
     ''' not be Nothing.
     ''' </summary>
     Private Function ResolvePageText(ByVal pageNumber As Integer, ByVal totalPages As Integer) As String
-        Dim sPageText As String = _footerText
+        Dim sPageText As String = _pageNumberText
         sPageText = sPageText.Replace("%page%", pageNumber.ToString())
         sPageText = sPageText.Replace("%total%", totalPages.ToString())
         Return sPageText

@@ -67,24 +67,24 @@ Namespace Brarevia.NetPrint
                     ' below; e.g. 1100 high with margins of 100 gives 900.
                     _pageNumberSpacing = .Bounds.Height - .Margins.Top - .Margins.Bottom
                 End With
-                _captionHeight = CInt(grGr.MeasureString(_captionText, _captionFont).Height)
-                _footerHeight2 = CInt(grGr.MeasureString(_footerText2, _headerFont).Height)
-                _footerHeight = CInt(grGr.MeasureString(_footerText, _pageNumberFont).Height)
+                _headerHeight = CInt(grGr.MeasureString(_headerText, _headerFont).Height)
+                _footerHeight = CInt(grGr.MeasureString(_footerText, _footerFont).Height)
+                _pageNumberHeight = CInt(grGr.MeasureString(_pageNumberText, _pageNumberFont).Height)
 
                 _extraSpacing = GetHeaderHeight()
                 _itemCount = GetColumnCount()
                 _columnOffset = GetRowCount()
 
-                ' Shrink the height by the caption line
-                _pageNumberSpacing -= _captionHeight
-                _pageNumberSpacing -= _footerHeight2
+                ' Shrink the height by the page header and footer lines
+                _pageNumberSpacing -= _headerHeight
+                _pageNumberSpacing -= _footerHeight
 
-                ' The third text line only takes space when _autoZoom is set.
-                If _autoZoom Then
-                    _pageNumberSpacing -= _footerHeight
+                ' The page number line only takes space when _showPageNumbers is set.
+                If _showPageNumbers Then
+                    _pageNumberSpacing -= _pageNumberHeight
                 End If
 
-                ' Example: 900 minus caption 20, second footer 15, header 30 and the fixed 20
+                ' Example: 900 minus page header 20, footer 15, column header 30 and the fixed 20
                 ' leaves 815 for rows.
                 _pageNumberSpacing = _pageNumberSpacing - _extraSpacing - 20
 
@@ -94,10 +94,10 @@ Namespace Brarevia.NetPrint
                     With Document.DefaultPageSettings
                         bounds_.X = (.Bounds.X) + .Margins.Left
                         bounds_.Y = (.Bounds.Y) + .Margins.Top
-                        bounds_.Y += _captionHeight
+                        bounds_.Y += _headerHeight
                         bounds_.Width = (.Bounds.Width) - (.Margins.Left + .Margins.Right)
                         bounds_.Height = (.Bounds.Height) - (.Margins.Top + .Margins.Bottom)
-                        bounds_.Height -= _footerHeight2 + _captionHeight
+                        bounds_.Height -= _footerHeight + _headerHeight
                     End With
 
                     tmpPPE = New PrintPageEventArgs(grGr, bounds_, Document.DefaultPageSettings.Bounds, Document.DefaultPageSettings)
@@ -189,11 +189,11 @@ Namespace Brarevia.NetPrint
             If Not (_contentControl Is Nothing) Then
                 _contentControl = Nothing
             End If
+            If Not (_footerFont Is Nothing) Then
+                _footerFont = Nothing
+            End If
             If Not (_headerFont Is Nothing) Then
                 _headerFont = Nothing
-            End If
-            If Not (_captionFont Is Nothing) Then
-                _captionFont = Nothing
             End If
             If Not (_pageNumberFont Is Nothing) Then
                 _pageNumberFont = Nothing

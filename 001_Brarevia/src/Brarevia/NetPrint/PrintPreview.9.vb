@@ -78,20 +78,20 @@ Partial Public Class PrintPreview
             End With
 
             ' Any header we should print ?
-            If _captionText IsNot "" Then
-                PagHeight -= _captionHeight
+            If _headerText IsNot "" Then
+                PagHeight -= _headerHeight
             End If
-            If _footerText2 IsNot "" Then
-                PagHeight -= _footerHeight2
-            End If
-            If _autoZoom Then
+            If _footerText IsNot "" Then
                 PagHeight -= _footerHeight
+            End If
+            If _showPageNumbers Then
+                PagHeight -= _pageNumberHeight
             End If
             PagHeight = PagHeight - _extraSpacing - 20
 
-            ' The page number is printed only when _autoZoom is set; this block handles the three
-            ' top positions.
-            If _autoZoom AndAlso (_pageNumberPosition = PageNumberPositionEnum.pnpTopLeft OrElse _
+            ' The page number is printed only when _showPageNumbers is set; this block handles the
+            ' three top positions.
+            If _showPageNumbers AndAlso (_pageNumberPosition = PageNumberPositionEnum.pnpTopLeft OrElse _
                 _pageNumberPosition = PageNumberPositionEnum.pnpTopCenter OrElse _pageNumberPosition = PageNumberPositionEnum.pnpTopRight) Then
                 Select Case _pageNumberPosition
                     Case PageNumberPositionEnum.pnpTopLeft
@@ -109,12 +109,12 @@ Partial Public Class PrintPreview
                     _pageNumberFont, gdiCellBrush, gdiCellRect, strFormat)
                 ' A top band moves the remaining area down. The bottom bands below only shrink its
                 ' height, because they are drawn against the bottom edge with LineAlignment Far.
-                ' The bottom page number is drawn first, so the second footer text sits above it.
-                gdiCellRect.Y += (_footerHeight)
-                gdiCellRect.Height -= (_footerHeight)
+                ' The bottom page number is drawn first, so the footer text sits above it.
+                gdiCellRect.Y += (_pageNumberHeight)
+                gdiCellRect.Height -= (_pageNumberHeight)
             End If
-            If _captionText IsNot "" Then
-                Select Case _footerPosition
+            If _headerText IsNot "" Then
+                Select Case _headerPosition
                     Case HeaderFooterPositionEnum.hfpLeft
                         strFormat.Alignment = StringAlignment.Near
                         strFormat.LineAlignment = StringAlignment.Near
@@ -125,13 +125,13 @@ Partial Public Class PrintPreview
                         strFormat.Alignment = StringAlignment.Far
                         strFormat.LineAlignment = StringAlignment.Near
                 End Select
-                gdiCellBrush.Color = _footerColor2
-                ev.Graphics.DrawString(ResolveFooterText(), _captionFont, _
+                gdiCellBrush.Color = _headerColor
+                ev.Graphics.DrawString(ResolveHeaderText(), _headerFont, _
                     gdiCellBrush, gdiCellRect, strFormat)
-                gdiCellRect.Y += (_captionHeight)
-                gdiCellRect.Height -= (_captionHeight)
+                gdiCellRect.Y += (_headerHeight)
+                gdiCellRect.Height -= (_headerHeight)
             End If
-            If _autoZoom AndAlso (_pageNumberPosition = PageNumberPositionEnum.pnpBottomLeft OrElse _
+            If _showPageNumbers AndAlso (_pageNumberPosition = PageNumberPositionEnum.pnpBottomLeft OrElse _
                 _pageNumberPosition = PageNumberPositionEnum.pnpBottomCenter OrElse _
                 _pageNumberPosition = PageNumberPositionEnum.pnpBottomRight) Then
                 Select Case _pageNumberPosition
@@ -149,10 +149,10 @@ Partial Public Class PrintPreview
                 ev.Graphics.DrawString(ResolvePageText(_currentPageNumber, _pageCount), _
                     _pageNumberFont, gdiCellBrush, _
                     gdiCellRect, strFormat)
-                gdiCellRect.Height -= (_footerHeight)
+                gdiCellRect.Height -= (_pageNumberHeight)
             End If
-            If _footerText2 IsNot "" Then
-                Select Case _footerPosition2
+            If _footerText IsNot "" Then
+                Select Case _footerPosition
                     Case HeaderFooterPositionEnum.hfpLeft
                         strFormat.Alignment = StringAlignment.Near
                         strFormat.LineAlignment = StringAlignment.Far
@@ -164,9 +164,9 @@ Partial Public Class PrintPreview
                         strFormat.LineAlignment = StringAlignment.Far
                 End Select
                 gdiCellBrush.Color = _footerColor
-                ev.Graphics.DrawString(ResolveHeaderText(), _headerFont, _
+                ev.Graphics.DrawString(ResolveFooterText(), _footerFont, _
                    gdiCellBrush, gdiCellRect, strFormat)
-                gdiCellRect.Height -= (_footerHeight2)
+                gdiCellRect.Height -= (_footerHeight)
             End If
 
             ' Leave a 10-unit gap below the top bands. PagHeight becomes the height the bands

@@ -47,20 +47,20 @@ Partial Public Class PrintPreview
 	Private _headerPadding As Integer = 0
 	Private _footerPadding As Integer = 0
 	Private _pageCount As Integer = 0
-	Private _autoZoom As Boolean = True
+	Private _showPageNumbers As Boolean = True
 	Private _footerColor As System.Drawing.Color = System.Drawing.Color.Black
 	''' <summary>
 	''' The ! suffix makes 8.25 a Single. With no unit given, the Font size is in points.
 	''' </summary>
-	Private _headerFont As System.Drawing.Font = New System.Drawing.Font(My.Resources.PRINTPRE_C90, 8.25!)
-	Private _footerHeight2 As Integer = 0
-	Private _footerPosition2 As HeaderFooterPositionEnum = HeaderFooterPositionEnum.hfpCenter
-	Private _footerText2 As String = My.Resources.PRINTPRE_C99
-	Private _footerColor2 As System.Drawing.Color = System.Drawing.Color.Black
-	Private _captionFont As System.Drawing.Font = New System.Drawing.Font(My.Resources.PRINTPRE_C90, 8.25!, FontStyle.Bold)
-	Private _captionHeight As Integer = 0
+	Private _footerFont As System.Drawing.Font = New System.Drawing.Font(My.Resources.PRINTPRE_C90, 8.25!)
+	Private _footerHeight As Integer = 0
 	Private _footerPosition As HeaderFooterPositionEnum = HeaderFooterPositionEnum.hfpCenter
-	Private _captionText As String = ""
+	Private _footerText As String = My.Resources.PRINTPRE_C99
+	Private _headerColor As System.Drawing.Color = System.Drawing.Color.Black
+	Private _headerFont As System.Drawing.Font = New System.Drawing.Font(My.Resources.PRINTPRE_C90, 8.25!, FontStyle.Bold)
+	Private _headerHeight As Integer = 0
+	Private _headerPosition As HeaderFooterPositionEnum = HeaderFooterPositionEnum.hfpCenter
+	Private _headerText As String = ""
 	Private _pageNumberSpacing As Integer = 0
 	''' <summary>
 	''' Margins are in hundredths of an inch, so 45 on every side leaves 0.45 inch, about 11.4 mm,
@@ -73,9 +73,9 @@ Partial Public Class PrintPreview
 	Private _currentPageNumber As Integer = 1
 	Private _pageNumberColor As System.Drawing.Color = System.Drawing.Color.Black
 	Private _pageNumberFont As System.Drawing.Font = New System.Drawing.Font(My.Resources.PRINTPRE_C90, 8.25!)
-	Private _footerHeight As Integer = 0
+	Private _pageNumberHeight As Integer = 0
 	Private _pageNumberPosition As PageNumberPositionEnum = PageNumberPositionEnum.pnpBottomRight
-	Private _footerText As String = My.Resources.PRINTPRE_PAGE_FORMAT
+	Private _pageNumberText As String = My.Resources.PRINTPRE_PAGE_FORMAT
 	''' <summary>
 	''' Both start at 1, which gives a one-page view.
 	''' </summary>
