@@ -464,9 +464,9 @@ Namespace Brarevia.NetPrint
             ' Every counter starts at 0 except the page number, which starts at 1 because it is
             ' shown to the user. _pageCount is not touched here.
             _currentCharPosition = 0
-            _headerPadding = 0
-            _footerPadding = 0
-            _pageIndex = 0
+            _currentColumn = 0
+            _currentRow = 0
+            _treeShiftLevel = 0
             _currentPageNumber = 1
 
         End Sub ' ResetPageState

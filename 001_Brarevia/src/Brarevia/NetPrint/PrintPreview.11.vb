@@ -14,22 +14,22 @@ Namespace Brarevia.NetPrint
     ''' </summary>
     ''' <param name="maxPages">Number of pages to process</param>
     Private Sub PrintPages(ByVal maxPages As Integer)
-      Dim page_numbers As Integer = 0
+      Dim pagesDone As Integer = 0
 
       Dim footerHeight As Integer
       Dim pageNumberHeight As Integer
       Dim headerHeight As Integer
-      Dim controlWidth As Integer
-      Dim controlHeight As Integer
+      Dim printableWidth As Integer
+      Dim printableHeight As Integer
       Dim rowsHeight As Integer
 
-      Dim picf As Control = Nothing
-      Dim picg As Graphics = Nothing
+      Dim measureControl As Control = Nothing
+      Dim measureGraphics As Graphics = Nothing
 
       Dim e As PrintPageEventArgs = Nothing
       Dim area As Rectangle = Nothing
 
-      Dim hdc As Graphics = Nothing
+      Dim pageGraphics As Graphics = Nothing
 
       Try
         ' Returns before any graphics object is created; the Finally block then has nothing to
@@ -39,23 +39,23 @@ Namespace Brarevia.NetPrint
         End If
 
         'Create a control and associate a graphics object to it to compute text dimensions
-        picf = New Control
+        measureControl = New Control
         ' This screen Graphics from an unparented control is used only for MeasureString. Its
         ' sizes need not match printer output exactly.
-        picg = picf.CreateGraphics()
+        measureGraphics = measureControl.CreateGraphics()
 
         'Obtain the viewable area dimensions
         Dim defaultPageSetting As PageSettings = Me.Document.DefaultPageSettings
         ' PageSettings bounds and margins are in hundredths of an inch. For example, 850 - 100 -
         ' 100 = 650 usable width.
-        controlWidth = defaultPageSetting.Bounds.Width - defaultPageSetting.Margins.Left - defaultPageSetting.Margins.Right
-        controlHeight = defaultPageSetting.Bounds.Height - defaultPageSetting.Margins.Top - defaultPageSetting.Margins.Bottom
+        printableWidth = defaultPageSetting.Bounds.Width - defaultPageSetting.Margins.Left - defaultPageSetting.Margins.Right
+        printableHeight = defaultPageSetting.Bounds.Height - defaultPageSetting.Margins.Top - defaultPageSetting.Margins.Bottom
         defaultPageSetting = Nothing
 
         'Find out text vertical height considering the fonts used in header, footer and page number strings
-        headerHeight = CInt(picg.MeasureString(Me.PageHeaderText, Me.PageHeaderFont).Height)
-        footerHeight = CInt(picg.MeasureString(Me.PageFooterText, Me.PageFooterFont).Height)
-        pageNumberHeight = CInt(picg.MeasureString(Me.PageNumberText, Me.PageNumberFont).Height)
+        headerHeight = CInt(measureGraphics.MeasureString(Me.PageHeaderText, Me.PageHeaderFont).Height)
+        footerHeight = CInt(measureGraphics.MeasureString(Me.PageFooterText, Me.PageFooterFont).Height)
+        pageNumberHeight = CInt(measureGraphics.MeasureString(Me.PageNumberText, Me.PageNumberFont).Height)
 
         'We arbitrarily set a PrintArea only for RichTextBox
         If TypeOf (Me._contentControl) Is System.Windows.Forms.RichTextBox Then
@@ -71,26 +71,26 @@ Namespace Brarevia.NetPrint
           area.Height -= (footerHeight + headerHeight)
           defaultPageSettings = Nothing
 
-          ' This second Graphics from picf is disposed in the Finally block together with the
-          ' first one.
-          hdc = picf.CreateGraphics()
+          ' This second Graphics from measureControl is disposed in the Finally block together with
+          ' the first one.
+          pageGraphics = measureControl.CreateGraphics()
           ' The event arguments are built by hand so PrintRichTextPage gets the same shape it
           ' receives from a real PrintPage event.
-          e = New PrintPageEventArgs(hdc, area, Me.Document.DefaultPageSettings.Bounds, Me.Document.DefaultPageSettings)
+          e = New PrintPageEventArgs(pageGraphics, area, Me.Document.DefaultPageSettings.Bounds, Me.Document.DefaultPageSettings)
 
           'We print each page only to get the number right
-          page_numbers = 0
+          pagesDone = 0
           Dim chars As Integer = 0
           Do
             PrintRichTextPage(e, False, chars)
-            page_numbers += 1
+            pagesDone += 1
             ' chars is read back after each page and stored, so the position reached is kept even
             ' when the loop ends on maxPages.
             Me._currentCharPosition = chars
             ' The loop stops when all characters are consumed or maxPages is reached. A zero or
             ' negative maxPages has already returned, so at least one page is always processed
             ' here.
-            If chars >= Me._characterCount Or page_numbers >= maxPages Then
+            If chars >= Me._characterCount Or pagesDone >= maxPages Then
               Exit Do
             End If
           Loop
@@ -101,37 +101,37 @@ Namespace Brarevia.NetPrint
         End If
 
 
-        page_numbers = 0
-        Dim tr As Integer
+        pagesDone = 0
+        Dim columnIndex As Integer
         Do
-          Dim rowsWidth As Integer = 0
-          Dim firstColumn As Integer = Me._headerPadding
-          ' _headerPadding is the column cursor in display order and _footerPadding is the row
+          Dim columnsWidth As Integer = 0
+          Dim firstColumn As Integer = Me._currentColumn
+          ' _currentColumn is the column cursor in display order and _currentRow is the row
           ' cursor. Both are fields, so the position reached here is kept for the next print or
           ' preview pass.
-          tr = Me.GetColumnIndexByDisplay(Me._headerPadding)
+          columnIndex = Me.GetColumnIndexByDisplay(Me._currentColumn)
 
           'If the column is visible
-          If Me.IsColumnVisible(tr) Then
+          If Me.IsColumnVisible(columnIndex) Then
             'Store the column width
-            rowsWidth = Me.GetColumnWidth(tr)
+            columnsWidth = Me.GetColumnWidth(columnIndex)
           Else
             ' A hidden column adds no width but still counts as a column position.
-            rowsWidth = 0
+            columnsWidth = 0
           End If
 
-          ' rowsWidth holds the columns taken so far plus the next one, and that next column is
-          ' taken while the total stays within controlWidth, as RenderPage does. For example, with
+          ' columnsWidth holds the columns taken so far plus the next one, and that next column is
+          ' taken while the total stays within printableWidth, as RenderPage does. For example, with
           ' 650 available and columns of 300, 300 and 200, the first two go on one page (600) and
           ' the third starts the next. A page's first column is taken even when it is wider.
-          Do While ((rowsWidth <= controlWidth OrElse Me._headerPadding = firstColumn) AndAlso Me._headerPadding < Me.GetColumnCount())
-            Me._headerPadding += 1
+          Do While ((columnsWidth <= printableWidth OrElse Me._currentColumn = firstColumn) AndAlso Me._currentColumn < Me.GetColumnCount())
+            Me._currentColumn += 1
 
-            If Me._headerPadding < Me.GetColumnCount() Then
-              tr = Me.GetColumnIndexByDisplay(Me._headerPadding)
+            If Me._currentColumn < Me.GetColumnCount() Then
+              columnIndex = Me.GetColumnIndexByDisplay(Me._currentColumn)
 
-              If Me.IsColumnVisible(tr) Then
-                rowsWidth += Me.GetColumnWidth(tr)
+              If Me.IsColumnVisible(columnIndex) Then
+                columnsWidth += Me.GetColumnWidth(columnIndex)
               End If
             End If
           Loop
@@ -139,62 +139,62 @@ Namespace Brarevia.NetPrint
 
           ' Rows only advance once every column has been consumed. The grid is therefore paged
           ' across columns first and then down, so 3 column slices over 2 row bands make 6 pages.
-          If Me._headerPadding = Me.GetColumnCount() Then
-            tr = Me.GetColumnIndexByDisplay(Me._headerPadding)
+          If Me._currentColumn = Me.GetColumnCount() Then
+            columnIndex = Me.GetColumnIndexByDisplay(Me._currentColumn)
 
             'Obtain the viewable area dimensions
             Dim defaultPageSettings As PageSettings = Me.Document.DefaultPageSettings
-            ' Both sizes are rebuilt from the page settings at each new row band. controlHeight is
+            ' Both sizes are rebuilt from the page settings at each new row band. printableHeight is
             ' reduced below, and without this reset the reductions would pile up band after band.
-            controlWidth = defaultPageSettings.Bounds.Width - defaultPageSettings.Margins.Left - defaultPageSettings.Margins.Right
-            controlHeight = defaultPageSettings.Bounds.Height - defaultPageSettings.Margins.Top - defaultPageSettings.Margins.Bottom
+            printableWidth = defaultPageSettings.Bounds.Width - defaultPageSettings.Margins.Left - defaultPageSettings.Margins.Right
+            printableHeight = defaultPageSettings.Bounds.Height - defaultPageSettings.Margins.Top - defaultPageSettings.Margins.Bottom
             defaultPageSettings = Nothing
 
-            Me._headerPadding = 0
+            Me._currentColumn = 0
 
             'Remove page footer height and page number text height from the available area
             If Me._showPageNumbers = True Then
               ' The page number text height is reserved only when page numbers are shown.
-              controlHeight -= pageNumberHeight
+              printableHeight -= pageNumberHeight
             End If
 
             ' Reserves the measured page header text height.
             If Me.PageHeaderText IsNot "" Then
-              controlHeight -= headerHeight
+              printableHeight -= headerHeight
             End If
 
             ' Reserves the measured page footer text height.
             If Me.PageFooterText IsNot "" Then
-              controlHeight -= footerHeight
+              printableHeight -= footerHeight
             End If
 
             'If there is the header, then decrease the available height by the header's height
             If Me.IsHeaderVisible() = True Then
               ' The grid column header row repeats on every page, so its height comes out of each
               ' band.
-              controlHeight -= Me.GetHeaderHeight()
+              printableHeight -= Me.GetHeaderHeight()
             End If
 
             ' Starts with the 20 units RenderPage leaves free at the bottom of each page, so the
             ' rows skipped here are the rows a printed page holds.
             rowsHeight = 20
 
-            ' Stops before a row whose height would push the total past controlHeight, or when the
+            ' Stops before a row whose height would push the total past printableHeight, or when the
             ' row count is reached. The first shown row is taken however tall it is.
-            Do While ((rowsHeight = 20 OrElse rowsHeight + Me.GetRowHeight(Me._footerPadding) <= controlHeight) AndAlso Me._footerPadding < Me.GetRowCount())
-              If Me.IsRowShown(Me._footerPadding) Then
-                rowsHeight += Me.GetRowHeight(Me._footerPadding)
+            Do While ((rowsHeight = 20 OrElse rowsHeight + Me.GetRowHeight(Me._currentRow) <= printableHeight) AndAlso Me._currentRow < Me.GetRowCount())
+              If Me.IsRowShown(Me._currentRow) Then
+                rowsHeight += Me.GetRowHeight(Me._currentRow)
               End If
 
-              Me._footerPadding += 1
+              Me._currentRow += 1
             Loop
           End If
 
-          page_numbers += 1
+          pagesDone += 1
 
           ' A zero maxPages returned earlier. A negative maxPages satisfies this test after the
           ' first page, so exactly one page is processed.
-          If page_numbers >= maxPages Then
+          If pagesDone >= maxPages Then
             Exit Do
           End If
         Loop
@@ -202,9 +202,9 @@ Namespace Brarevia.NetPrint
         'Release the measurement graphics
         If Not e Is Nothing Then e = Nothing
         ' The Graphics is disposed before the control it was created from.
-        If Not picg Is Nothing Then picg.Dispose() : picg = Nothing
-        If Not hdc Is Nothing Then hdc.Dispose() : hdc = Nothing
-        If Not picf Is Nothing Then picf.Dispose() : picf = Nothing
+        If Not measureGraphics Is Nothing Then measureGraphics.Dispose() : measureGraphics = Nothing
+        If Not pageGraphics Is Nothing Then pageGraphics.Dispose() : pageGraphics = Nothing
+        If Not measureControl Is Nothing Then measureControl.Dispose() : measureControl = Nothing
       End Try
     End Sub
     Public Overrides Sub Refresh()

@@ -513,14 +513,14 @@ Partial Public Class PrintPreview
 
         ElseIf TypeOf _contentControl Is CheckedListBox Then
             ' List-style controls have no column widths, so their single printed column uses
-            ' _fallbackColumnWidth.
-            iWidth = _fallbackColumnWidth
+            ' _printableWidth.
+            iWidth = _printableWidth
 
         ElseIf TypeOf _contentControl Is ListBox Then
-            iWidth = _fallbackColumnWidth
+            iWidth = _printableWidth
 
         ElseIf TypeOf _contentControl Is TreeView Then
-            iWidth = _fallbackColumnWidth
+            iWidth = _printableWidth
 
         End If
 

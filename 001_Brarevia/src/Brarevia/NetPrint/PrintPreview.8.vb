@@ -46,61 +46,61 @@ Namespace Brarevia.NetPrint
 #Region "ComputePages"
             ' (re)-calculates the number of pages for all possible situations (based on rtb, grd, etc.)
 
-            Dim rtbGrWi As Integer = 1
-            Dim rtbGrHe As Integer = 1
-            Dim columns As Integer = 0
-            Dim rows As Integer = 0
+            Dim pagesAcross As Integer = 1
+            Dim pagesDown As Integer = 1
+            Dim columnsWidth As Integer = 0
+            Dim rowsHeight As Integer = 0
             Dim r As Integer = 0
             Dim c As Integer = 0
-            Dim grGr As Graphics = Nothing
-            Dim tmpPPE As PrintPageEventArgs = Nothing
-            Dim bounds_ As Rectangle = Nothing
+            Dim measureGraphics As Graphics = Nothing
+            Dim pageArgs As PrintPageEventArgs = Nothing
+            Dim area As Rectangle = Nothing
             Try
                 ' Reset because the rich text loop counts upward from zero.
                 _pageCount = 0
 
                 ' First of all determine the visible content size according to the Margins and headings
-                grGr = CreateGraphics()
+                measureGraphics = CreateGraphics()
                 With Document.DefaultPageSettings
-                    _fallbackColumnWidth = .Bounds.Width - .Margins.Left - .Margins.Right
+                    _printableWidth = .Bounds.Width - .Margins.Left - .Margins.Right
                     ' Starts as the usable height inside the top and bottom margins and is reduced
                     ' below; e.g. 1100 high with margins of 100 gives 900.
-                    _pageNumberSpacing = .Bounds.Height - .Margins.Top - .Margins.Bottom
+                    _rowAreaHeight = .Bounds.Height - .Margins.Top - .Margins.Bottom
                 End With
-                _headerHeight = CInt(grGr.MeasureString(_headerText, _headerFont).Height)
-                _footerHeight = CInt(grGr.MeasureString(_footerText, _footerFont).Height)
-                _pageNumberHeight = CInt(grGr.MeasureString(_pageNumberText, _pageNumberFont).Height)
+                _headerHeight = CInt(measureGraphics.MeasureString(_headerText, _headerFont).Height)
+                _footerHeight = CInt(measureGraphics.MeasureString(_footerText, _footerFont).Height)
+                _pageNumberHeight = CInt(measureGraphics.MeasureString(_pageNumberText, _pageNumberFont).Height)
 
-                _extraSpacing = GetHeaderHeight()
-                _itemCount = GetColumnCount()
-                _columnOffset = GetRowCount()
+                _columnHeaderHeight = GetHeaderHeight()
+                _columnCount = GetColumnCount()
+                _rowCount = GetRowCount()
 
                 ' Shrink the height by the page header and footer lines
-                _pageNumberSpacing -= _headerHeight
-                _pageNumberSpacing -= _footerHeight
+                _rowAreaHeight -= _headerHeight
+                _rowAreaHeight -= _footerHeight
 
                 ' The page number line only takes space when _showPageNumbers is set.
                 If _showPageNumbers Then
-                    _pageNumberSpacing -= _pageNumberHeight
+                    _rowAreaHeight -= _pageNumberHeight
                 End If
 
                 ' Example: 900 minus page header 20, footer 15, column header 30 and the fixed 20
                 ' leaves 815 for rows.
-                _pageNumberSpacing = _pageNumberSpacing - _extraSpacing - 20
+                _rowAreaHeight = _rowAreaHeight - _columnHeaderHeight - 20
 
                 If TypeOf _contentControl Is RichTextBox Then
 
-                    bounds_ = New Rectangle
+                    area = New Rectangle
                     With Document.DefaultPageSettings
-                        bounds_.X = (.Bounds.X) + .Margins.Left
-                        bounds_.Y = (.Bounds.Y) + .Margins.Top
-                        bounds_.Y += _headerHeight
-                        bounds_.Width = (.Bounds.Width) - (.Margins.Left + .Margins.Right)
-                        bounds_.Height = (.Bounds.Height) - (.Margins.Top + .Margins.Bottom)
-                        bounds_.Height -= _footerHeight + _headerHeight
+                        area.X = (.Bounds.X) + .Margins.Left
+                        area.Y = (.Bounds.Y) + .Margins.Top
+                        area.Y += _headerHeight
+                        area.Width = (.Bounds.Width) - (.Margins.Left + .Margins.Right)
+                        area.Height = (.Bounds.Height) - (.Margins.Top + .Margins.Bottom)
+                        area.Height -= _footerHeight + _headerHeight
                     End With
 
-                    tmpPPE = New PrintPageEventArgs(grGr, bounds_, Document.DefaultPageSettings.Bounds, Document.DefaultPageSettings)
+                    pageArgs = New PrintPageEventArgs(measureGraphics, area, Document.DefaultPageSettings.Bounds, Document.DefaultPageSettings)
 
                     ' Let's recalculate the number of pages
                     r = 0
@@ -108,7 +108,7 @@ Namespace Brarevia.NetPrint
                     ' position returned for the page and is copied to _currentCharPosition, which
                     ' sets where the next page starts.
                     Do
-                        PrintRichTextPage(tmpPPE, False, r)
+                        PrintRichTextPage(pageArgs, False, r)
                         _pageCount += 1
                         _currentCharPosition = r
                     Loop While r < _characterCount
@@ -118,30 +118,30 @@ Namespace Brarevia.NetPrint
                                  Or TypeOf _contentControl Is ListBox Or TypeOf _contentControl Is CheckedListBox Or TypeOf _contentControl Is TreeView Then
 
                         ' 1. Get count of columns per page
-                        columns = 0
-                        For r = 0 To _itemCount - 1
+                        columnsWidth = 0
+                        For r = 0 To _columnCount - 1
                             If IsColumnVisible(r) Then
                                 ' Get width of each column, accumulate total width
-                                columns += GetColumnWidth(r)
-                                ' If overflow, increase rtbGrWi; the overflowing column starts the next page
+                                columnsWidth += GetColumnWidth(r)
+                                ' If overflow, increase pagesAcross; the overflowing column starts the next page
                                 ' unless it is alone on its page, which it then fills by itself
-                                If columns > _fallbackColumnWidth AndAlso columns > GetColumnWidth(r) Then
-                                    rtbGrWi += 1
-                                    columns = GetColumnWidth(r)
+                                If columnsWidth > _printableWidth AndAlso columnsWidth > GetColumnWidth(r) Then
+                                    pagesAcross += 1
+                                    columnsWidth = GetColumnWidth(r)
                                 End If
                             End If
                         Next
 
                         ' 2. Get count of rows per page
-                        rows = 0
-                        For r = 0 To _columnOffset - 1
+                        rowsHeight = 0
+                        For r = 0 To _rowCount - 1
                             If IsRowShown(r) Then
-                                rows += GetRowHeight(r)
-                                ' If overflow, increase rtbGrHe; a row alone on its page fills
+                                rowsHeight += GetRowHeight(r)
+                                ' If overflow, increase pagesDown; a row alone on its page fills
                                 ' it by itself, however tall
-                                If rows > _pageNumberSpacing AndAlso rows > GetRowHeight(r) Then
-                                    rtbGrHe += 1
-                                    rows = 0
+                                If rowsHeight > _rowAreaHeight AndAlso rowsHeight > GetRowHeight(r) Then
+                                    pagesDown += 1
+                                    rowsHeight = 0
                                     ' Stepping back makes Next revisit the overflowing row, so it
                                     ' is counted again on the new page. Example: usable height
                                     ' 100, rows of 40: 40, 80, then 120 overflows, the row is
@@ -153,12 +153,12 @@ Namespace Brarevia.NetPrint
 
                     ElseIf TypeOf _contentControl Is Image Then
                         ' For images the two counts are used directly as pages across and down.
-                        rtbGrWi = _itemCount
-                        rtbGrHe = _columnOffset
+                        pagesAcross = _columnCount
+                        pagesDown = _rowCount
                     End If
 
                     ' The total number of pages is columns * rows
-                    _pageCount = rtbGrWi * rtbGrHe
+                    _pageCount = pagesAcross * pagesDown
                 End If
 
                 ' Keeps the printer dialog range equal to the computed count.
@@ -170,12 +170,12 @@ Namespace Brarevia.NetPrint
                 End With
 
             Finally
-                If Not (tmpPPE Is Nothing) Then
-                    tmpPPE = Nothing
+                If Not (pageArgs Is Nothing) Then
+                    pageArgs = Nothing
                 End If
-                If Not (grGr Is Nothing) Then
-                    grGr.Dispose()
-                    grGr = Nothing
+                If Not (measureGraphics Is Nothing) Then
+                    measureGraphics.Dispose()
+                    measureGraphics = Nothing
                 End If
             End Try
 #End Region

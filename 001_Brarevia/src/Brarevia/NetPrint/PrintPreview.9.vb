@@ -9,7 +9,7 @@ Partial Public Class PrintPreview
 
     ''' <summary>
     ''' Renders one page per PrintPage call and sets HasMorePages. Position is kept between calls in
-    ''' _headerPadding (the next display column) and _footerPadding (the next row). Pages therefore
+    ''' _currentColumn (the next display column) and _currentRow (the next row). Pages therefore
     ''' go by column band: every column for one block of rows, then the next rows from column zero.
     ''' Each column is filled top to bottom before the next column to its right.
     ''' </summary>
@@ -25,10 +25,10 @@ Partial Public Class PrintPreview
         Dim fltWidth As Single = 0
         Dim treeIndent As Integer = 0
         ' These hold the page's first display column and first row. The header pass moves
-        ' _headerPadding and each body column moves _footerPadding, and both are reset to these
+        ' _currentColumn and each body column moves _currentRow, and both are reset to these
         ' values.
-        Dim startcol As Integer = _headerPadding
-        Dim ystart As Integer = _footerPadding
+        Dim firstColumn As Integer = _currentColumn
+        Dim firstRow As Integer = _currentRow
         Dim lineEndX As Integer = 0
         Dim gdiCheckBoxState As System.Windows.Forms.ButtonState = ButtonState.Flat
         Dim PagWidth As Integer = 0
@@ -87,7 +87,7 @@ Partial Public Class PrintPreview
             If _showPageNumbers Then
                 PagHeight -= _pageNumberHeight
             End If
-            PagHeight = PagHeight - _extraSpacing - 20
+            PagHeight = PagHeight - _columnHeaderHeight - 20
 
             ' The page number is printed only when _showPageNumbers is set; this block handles the
             ' three top positions.
@@ -170,17 +170,18 @@ Partial Public Class PrintPreview
             End If
 
             ' Leave a 10-unit gap below the top bands. PagHeight becomes the height the bands
-            ' left, less 20 units at the bottom. Header cells are drawn with height _extraSpacing.
+            ' left, less 20 units at the bottom. Header cells are drawn with height
+            ' _columnHeaderHeight.
             gdiCellRect.Y += (10)
             PrintUnitY = gdiCellRect.Top
             PagHeight = gdiCellRect.Height - 20
-            gdiCellRect.Height = _extraSpacing
+            gdiCellRect.Height = _columnHeaderHeight
 
             ' column headers
             If IsHeaderVisible() Then
                 ' Set the first column's width so the loop test below can check that it fits.
-                If _headerPadding < _itemCount Then
-                    colIndex = GetColumnIndexByDisplay(_headerPadding)
+                If _currentColumn < _columnCount Then
+                    colIndex = GetColumnIndexByDisplay(_currentColumn)
                     If IsColumnVisible(colIndex) Then
                         gdiCellRect.Width = GetColumnWidth(colIndex)
                     Else
@@ -192,9 +193,9 @@ Partial Public Class PrintPreview
                 ' 600, and 600 + 200 - 100 = 700 > 600, so the third column waits for the next
                 ' page. Hidden columns have width 0 and never end the loop. The first shown column
                 ' of a page is taken even when it is wider than the page.
-                While (gdiCellRect.X + gdiCellRect.Width - PrintUnitX <= PagWidth OrElse gdiCellRect.X = PrintUnitX) AndAlso _headerPadding < _itemCount
+                While (gdiCellRect.X + gdiCellRect.Width - PrintUnitX <= PagWidth OrElse gdiCellRect.X = PrintUnitX) AndAlso _currentColumn < _columnCount
                     gdiCellRect.Y = PrintUnitY
-                    colIndex = GetColumnIndexByDisplay(_headerPadding)
+                    colIndex = GetColumnIndexByDisplay(_currentColumn)
                     If IsColumnVisible(colIndex) Then
                         ' Header wrapping and alignment come from the column.
                         strFormat.FormatFlags = GetTextWrapFlags(colIndex)
@@ -212,11 +213,11 @@ Partial Public Class PrintPreview
                         gdiCellRect.Width += 4
                         gdiCellRect.X += GetColumnWidth(colIndex)
                     End If
-                    _headerPadding += 1
+                    _currentColumn += 1
                     ' Look up the next column's width for the fit test; a hidden column counts as
                     ' 0.
-                    If _headerPadding < _itemCount Then
-                        colIndex = GetColumnIndexByDisplay(_headerPadding)
+                    If _currentColumn < _columnCount Then
+                        colIndex = GetColumnIndexByDisplay(_currentColumn)
                         If IsColumnVisible(colIndex) Then
                             gdiCellRect.Width = GetColumnWidth(colIndex)
                         Else
@@ -228,11 +229,11 @@ Partial Public Class PrintPreview
 
             gdiCellRect.X = PrintUnitX   ' reset x to the left margin
             blnFirstColumn = True
-            ' The header pass moved _headerPadding past the columns it drew. The body starts again
+            ' The header pass moved _currentColumn past the columns it drew. The body starts again
             ' from the same first column so body cells line up under their headers.
-            _headerPadding = startcol
-            If _headerPadding < _itemCount Then
-                colIndex = GetColumnIndexByDisplay(_headerPadding)
+            _currentColumn = firstColumn
+            If _currentColumn < _columnCount Then
+                colIndex = GetColumnIndexByDisplay(_currentColumn)
                 If IsColumnVisible(colIndex) Then
                     gdiCellRect.Width = GetColumnWidth(colIndex)
                 Else
@@ -242,7 +243,7 @@ Partial Public Class PrintPreview
 
             ' Same fit test as the header pass, so the body covers exactly the columns whose
             ' headers were drawn.
-            While (gdiCellRect.X + gdiCellRect.Width - PrintUnitX <= PagWidth OrElse gdiCellRect.X = PrintUnitX) AndAlso _headerPadding < _itemCount
+            While (gdiCellRect.X + gdiCellRect.Width - PrintUnitX <= PagWidth OrElse gdiCellRect.X = PrintUnitX) AndAlso _currentColumn < _columnCount
                 If IsHeaderVisible() Then
                     ' Rows start GetHeaderHeight below the top when headers are shown.
                     gdiCellRect.Y = PrintUnitY + GetHeaderHeight()
@@ -250,19 +251,19 @@ Partial Public Class PrintPreview
                     gdiCellRect.Y = PrintUnitY
                 End If
                 rowsTop = gdiCellRect.Y
-                colIndex = GetColumnIndexByDisplay(_headerPadding)
+                colIndex = GetColumnIndexByDisplay(_currentColumn)
                 If IsColumnVisible(colIndex) Then
                     blnFirstRow = True
                     ' A row is printed while its bottom, measured from PrintUnitY, stays within
                     ' PagHeight, and the first shown row of the column however tall it is. Rows
                     ' with IsRowShown false are consumed without moving Y.
-                    While _footerPadding < GetRowCount() AndAlso (gdiCellRect.Y + GetRowHeight(_footerPadding) - PrintUnitY <= PagHeight OrElse gdiCellRect.Y = rowsTop)
-                        If IsRowShown(_footerPadding) Then
-                            colIndex = GetColumnIndexByDisplay(_headerPadding)
-                            gdiCellRect.Height = GetRowHeight(_footerPadding)
+                    While _currentRow < GetRowCount() AndAlso (gdiCellRect.Y + GetRowHeight(_currentRow) - PrintUnitY <= PagHeight OrElse gdiCellRect.Y = rowsTop)
+                        If IsRowShown(_currentRow) Then
+                            colIndex = GetColumnIndexByDisplay(_currentColumn)
+                            gdiCellRect.Height = GetRowHeight(_currentRow)
 
                             ' Draw the background of the cell
-                            gdiCellBrush.Color = GetCellBackColor(_footerPadding, colIndex)
+                            gdiCellBrush.Color = GetCellBackColor(_currentRow, colIndex)
                             ev.Graphics.FillRectangle(gdiCellBrush, gdiCellRect)
 
                             ' Solid2 draws each cell's full rectangle. Previewing draws the
@@ -290,24 +291,24 @@ Partial Public Class PrintPreview
 
                             ' Wrapping and alignment are set per cell, overriding the header
                             ' settings.
-                            strFormat.FormatFlags = GetCellWrapFlags(_footerPadding, colIndex)
-                            ApplyAlignment(GetColumnAlignment(_footerPadding, colIndex), strFormat)
-                            gdiCellBrush.Color = GetCellForeColor(_footerPadding, colIndex)
+                            strFormat.FormatFlags = GetCellWrapFlags(_currentRow, colIndex)
+                            ApplyAlignment(GetColumnAlignment(_currentRow, colIndex), strFormat)
+                            gdiCellBrush.Color = GetCellForeColor(_currentRow, colIndex)
                             colType = GetColumnType(colIndex)
 
                             Select Case colType
                                 Case ButtonKind.Close
                                     ' tree column
-                                    nodeLevel = GetNodeLevel(_footerPadding)
+                                    nodeLevel = GetNodeLevel(_currentRow)
                                     treeIndent = GetTreeIndent()
                                     lastNode = GetLastNodeOffset()
                                     ' Width the node content needs: the text plus any check box
                                     ' and image drawn before it, plus 1.
-                                    textWidth = CInt(ev.Graphics.MeasureString(GetCellText(_footerPadding, colIndex), GetCellFont(_footerPadding, colIndex)).Width) + 1
+                                    textWidth = CInt(ev.Graphics.MeasureString(GetCellText(_currentRow, colIndex), GetCellFont(_currentRow, colIndex)).Width) + 1
                                     If IsCheckBoxColumn(colIndex) Then
                                         textWidth += SystemInformation.MenuCheckSize.Width
                                     End If
-                                    imagCell = GetCellImage(_footerPadding, colIndex)
+                                    imagCell = GetCellImage(_currentRow, colIndex)
                                     If imagCell IsNot Nothing Then
                                         textWidth += imagCell.Width
                                     End If
@@ -326,14 +327,14 @@ Partial Public Class PrintPreview
                                         TempX += treeIndent
                                     End If
                                     textStartX = TempX
-                                    ' _pageIndex persists across rows and pages and holds the
+                                    ' _treeShiftLevel persists across rows and pages and holds the
                                     ' level at which deep nodes were shifted left. If the content
                                     ' would pass the cell's right edge and such a shift is active,
-                                    ' indent relative to that level: level 5 with _pageIndex 3
+                                    ' indent relative to that level: level 5 with _treeShiftLevel 3
                                     ' gives two steps. Otherwise the shift is dropped.
-                                    If textStartX + textWidth > gdiCellRect.Right And _pageIndex > 0 Then
+                                    If textStartX + textWidth > gdiCellRect.Right And _treeShiftLevel > 0 Then
                                         TempX = gdiCellRect.X
-                                        TempX += treeIndent * (nodeLevel - _pageIndex)
+                                        TempX += treeIndent * (nodeLevel - _treeShiftLevel)
                                         If HasRootLines() Then
                                             rootLineX = gdiCellRect.X
                                             If Not HasImageList() Then
@@ -343,13 +344,13 @@ Partial Public Class PrintPreview
                                         End If
                                         textStartX = TempX
                                     Else
-                                        _pageIndex = 0
+                                        _treeShiftLevel = 0
                                     End If
                                     ' If it is still too wide, start at the cell's left edge and
-                                    ' record this level in _pageIndex, so the following rows are
-                                    ' shifted by the same amount.
+                                    ' record this level in _treeShiftLevel, so the following rows
+                                    ' are shifted by the same amount.
                                     If textStartX + textWidth > gdiCellRect.Right Then
-                                        _pageIndex = nodeLevel
+                                        _treeShiftLevel = nodeLevel
                                         TempX = gdiCellRect.X
                                         If HasRootLines() Then
                                             rootLineX = gdiCellRect.X
@@ -376,8 +377,8 @@ Partial Public Class PrintPreview
                                         ' none. Select Case takes the first match, so row 0 starts
                                         ' the line even when it is also the last node. Each line
                                         ' is drawn only when it stays inside the cell.
-                                        If HasRootLines() And _pageIndex = 0 Then
-                                            Select Case _footerPadding
+                                        If HasRootLines() And _treeShiftLevel = 0 Then
+                                            Select Case _currentRow
                                                 Case 0
                                                     TempY = CInt(gdiCellRect.Y + gdiCellRect.Height / 2)
                                                     lineEndY = gdiCellRect.Y + gdiCellRect.Height
@@ -413,7 +414,7 @@ Partial Public Class PrintPreview
                                         ' Draw a stub from the top of the row to its middle at the
                                         ' connector position, for nodes deeper than the shift
                                         ' level.
-                                        If nodeLevel - _pageIndex > 0 Then
+                                        If nodeLevel - _treeShiftLevel > 0 Then
                                             If HasGridLines() Then
                                                 TempY = gdiCellRect.Y
                                                 lineEndY = CInt(gdiCellRect.Y + gdiCellRect.Height / 2)
@@ -433,7 +434,7 @@ Partial Public Class PrintPreview
                                                 If IsCheckBoxColumn(colIndex) Then
                                                     lineEndX -= CInt(SystemInformation.MenuCheckSize.Width / 2)
                                                 Else
-                                                    imagCell = GetCellImage(_footerPadding, colIndex)
+                                                    imagCell = GetCellImage(_currentRow, colIndex)
                                                     If imagCell IsNot Nothing Then
                                                         lineEndX -= CInt(imagCell.Width / 2)
                                                     End If
@@ -451,13 +452,13 @@ Partial Public Class PrintPreview
                                     End If
 
                                     If IsCheckBoxColumn(colIndex) Then
-                                        cellCheckVal = GetCellValue(_footerPadding, colIndex)
+                                        cellCheckVal = GetCellValue(_currentRow, colIndex)
                                         gdiCheckBoxState = ButtonState.Flat
                                         ' Nothing and DBNull print as unchecked; any other value
                                         ' goes through CBool.
                                         If cellCheckVal IsNot Nothing Then
                                             If Not IsDBNull(cellCheckVal) Then
-                                                If CBool(GetCellValue(_footerPadding, colIndex)) Then
+                                                If CBool(GetCellValue(_currentRow, colIndex)) Then
                                                     gdiCheckBoxState = ButtonState.Checked
                                                 End If
                                             End If
@@ -491,7 +492,7 @@ Partial Public Class PrintPreview
                                     End If
 
                                     ' image of the node
-                                    imagCell = GetCellImage(_footerPadding, colIndex)
+                                    imagCell = GetCellImage(_currentRow, colIndex)
                                     If imagCell IsNot Nothing Then
                                         TempY = gdiCellRect.Y
                                         fltWidth = imagCell.Width
@@ -521,7 +522,7 @@ Partial Public Class PrintPreview
                                     TempY = gdiCellRect.Y
                                     ' The text fills from the current X to the cell's right edge.
                                     gdiRect = New Rectangle(TempX, TempY, gdiCellRect.Right - TempX, gdiCellRect.Bottom - TempY)
-                                    ev.Graphics.DrawString(GetCellText(_footerPadding, colIndex), GetCellFont(_footerPadding, colIndex), gdiCellBrush, gdiRect, strFormat)
+                                    ev.Graphics.DrawString(GetCellText(_currentRow, colIndex), GetCellFont(_currentRow, colIndex), gdiCellBrush, gdiRect, strFormat)
 
                                 ' Next centres the check box in the cell and draws nothing else.
                                 ' Last places the check box 3 units in from the left, followed by
@@ -530,7 +531,7 @@ Partial Public Class PrintPreview
                                     TempX = gdiCellRect.X
                                     TempY = gdiCellRect.Y
                                     If IsCheckBoxColumn(colIndex) Then
-                                        cellCheckVal = GetCellValue(_footerPadding, colIndex)
+                                        cellCheckVal = GetCellValue(_currentRow, colIndex)
                                         gdiCheckBoxState = ButtonState.Flat
                                         If cellCheckVal IsNot Nothing AndAlso Not IsDBNull(cellCheckVal) Then
                                             If CBool(cellCheckVal) Then
@@ -550,7 +551,7 @@ Partial Public Class PrintPreview
                                         TempX = TempX + CInt(fltWidth) + 3
                                     End If
                                     If colType = ButtonKind.Last Then
-                                        imagCell = GetCellImage(_footerPadding, colIndex)
+                                        imagCell = GetCellImage(_currentRow, colIndex)
                                         If imagCell IsNot Nothing Then
                                             fltWidth = imagCell.Width
                                             If TempX + fltWidth > gdiCellRect.Right Then
@@ -567,12 +568,12 @@ Partial Public Class PrintPreview
                                             End If
                                         End If
                                         gdiRect = New Rectangle(TempX, TempY, gdiCellRect.Right - TempX, gdiCellRect.Bottom - TempY)
-                                        ev.Graphics.DrawString(GetCellText(_footerPadding, colIndex), GetCellFont(_footerPadding, colIndex), gdiCellBrush, gdiRect, strFormat)
+                                        ev.Graphics.DrawString(GetCellText(_currentRow, colIndex), GetCellFont(_currentRow, colIndex), gdiCellBrush, gdiRect, strFormat)
                                     End If
 
                                 Case ButtonKind.ZoomOut
                                     ' image column
-                                    imagCell = GetCellImage(_footerPadding, colIndex)
+                                    imagCell = GetCellImage(_currentRow, colIndex)
                                     If imagCell IsNot Nothing Then
                                         TempX = gdiCellRect.X
                                         TempY = gdiCellRect.Y
@@ -584,8 +585,8 @@ Partial Public Class PrintPreview
                                         ' released first.
                                         If gdiOldClip IsNot Nothing Then gdiOldClip.Dispose()
                                         gdiOldClip = ev.Graphics.Clip
-                                        If GetImageLayout(_footerPadding, colIndex) = DisplayMode.Normal OrElse GetImageLayout(_footerPadding, colIndex) = DisplayMode.None Then
-                                            Select Case GetColumnAlignment(_footerPadding, colIndex)
+                                        If GetImageLayout(_currentRow, colIndex) = DisplayMode.Normal OrElse GetImageLayout(_currentRow, colIndex) = DisplayMode.None Then
+                                            Select Case GetColumnAlignment(_currentRow, colIndex)
                                                 Case CellAlignment.None
                                                     TempX = gdiCellRect.X
                                                     TempY = CInt(gdiCellRect.Y + gdiCellRect.Height / 2 - imagCell.Height / 2)
@@ -620,11 +621,11 @@ Partial Public Class PrintPreview
                                             ev.Graphics.SetClip(gdiCellRect)
                                             ev.Graphics.DrawImage(imagCell, TempX, TempY, imagCell.Width, imagCell.Height)
                                             ev.Graphics.Clip = gdiOldClip
-                                        ElseIf GetImageLayout(_footerPadding, colIndex) = DisplayMode.FitToPage Then
+                                        ElseIf GetImageLayout(_currentRow, colIndex) = DisplayMode.FitToPage Then
                                             ' FitToPage fills the cell and does not keep the
                                             ' image's aspect ratio.
                                             ev.Graphics.DrawImage(imagCell, gdiCellRect.Left, gdiCellRect.Top, gdiCellRect.Width, gdiCellRect.Height)
-                                        ElseIf GetImageLayout(_footerPadding, colIndex) = DisplayMode.Stretch Then
+                                        ElseIf GetImageLayout(_currentRow, colIndex) = DisplayMode.Stretch Then
                                             fltWidth = 0
                                             fltHeight = 0
                                             ' Stretch keeps the aspect ratio. Example: an image
@@ -640,7 +641,7 @@ Partial Public Class PrintPreview
                                                 fltHeight = gdiCellRect.Height
                                                 fltWidth = fltHeight / fltImageRatio
                                             End If
-                                            Select Case GetColumnAlignment(_footerPadding, colIndex)
+                                            Select Case GetColumnAlignment(_currentRow, colIndex)
                                                 Case CellAlignment.None
                                                     TempX = gdiCellRect.X
                                                     TempY = CInt(gdiCellRect.Y + gdiCellRect.Height / 2 - fltHeight / 2)
@@ -682,8 +683,8 @@ Partial Public Class PrintPreview
                                     gdiCellRect.Width -= 4
                                     ' A new underlined font is made for each cell and disposed by
                                     ' Using after drawing.
-                                    Using underlineFont As Font = New Font(GetCellFont(_footerPadding, colIndex), FontStyle.Underline)
-                                        ev.Graphics.DrawString(GetCellText(_footerPadding, colIndex), underlineFont, gdiCellBrush, gdiCellRect, strFormat)
+                                    Using underlineFont As Font = New Font(GetCellFont(_currentRow, colIndex), FontStyle.Underline)
+                                        ev.Graphics.DrawString(GetCellText(_currentRow, colIndex), underlineFont, gdiCellBrush, gdiCellRect, strFormat)
                                     End Using
                                     gdiCellRect.X -= 2
                                     gdiCellRect.Width += 4
@@ -692,53 +693,53 @@ Partial Public Class PrintPreview
                                     ' text column
                                     gdiCellRect.X += 2
                                     gdiCellRect.Width -= 4
-                                    ev.Graphics.DrawString(GetCellText(_footerPadding, colIndex), GetCellFont(_footerPadding, colIndex), gdiCellBrush, gdiCellRect, strFormat)
+                                    ev.Graphics.DrawString(GetCellText(_currentRow, colIndex), GetCellFont(_currentRow, colIndex), gdiCellBrush, gdiCellRect, strFormat)
                                     gdiCellRect.X -= 2
                                     gdiCellRect.Width += 4
                             End Select
 
                             ' print right edge line if this is the last column on the page
                             If GetGridBorder() = GridBorder.Finished Then
-                                If _headerPadding + 1 >= _itemCount Then
+                                If _currentColumn + 1 >= _columnCount Then
                                     ev.Graphics.DrawLine(gdiGridPen, gdiCellRect.X + gdiCellRect.Width, gdiCellRect.Y, gdiCellRect.X + gdiCellRect.Width, gdiCellRect.Y + gdiCellRect.Height)
                                 Else
-                                    If gdiCellRect.X + GetColumnWidth(colIndex) + GetColumnWidth(GetColumnIndexByDisplay(_headerPadding + 1)) - PrintUnitX > PagWidth Then
+                                    If gdiCellRect.X + GetColumnWidth(colIndex) + GetColumnWidth(GetColumnIndexByDisplay(_currentColumn + 1)) - PrintUnitX > PagWidth Then
                                         ev.Graphics.DrawLine(gdiGridPen, gdiCellRect.X + gdiCellRect.Width, gdiCellRect.Y, gdiCellRect.X + gdiCellRect.Width, gdiCellRect.Y + gdiCellRect.Height)
                                     End If
                                 End If
                             End If
                             ' Y moves down only for shown rows, so hidden rows take no space.
-                            gdiCellRect.Y += GetRowHeight(_footerPadding)
+                            gdiCellRect.Y += GetRowHeight(_currentRow)
                         End If
-                        _footerPadding += 1
+                        _currentRow += 1
                         ' Close the column with a bottom line once the next row would not fit or
                         ' the rows run out. The test uses the current cell's height, not the next
                         ' row's.
                         If GetGridBorder() = GridBorder.Previewing Then
-                            If gdiCellRect.Y + gdiCellRect.Height - PrintUnitY > PagHeight OrElse _footerPadding >= GetRowCount() Then
+                            If gdiCellRect.Y + gdiCellRect.Height - PrintUnitY > PagHeight OrElse _currentRow >= GetRowCount() Then
                                 ev.Graphics.DrawLine(gdiGridPen, gdiCellRect.X, gdiCellRect.Y, gdiCellRect.X + gdiCellRect.Width, gdiCellRect.Y)
                             End If
                         End If
                     End While
                     ' Move right by the width of the column just printed.
-                    colIndex = GetColumnIndexByDisplay(_headerPadding)
+                    colIndex = GetColumnIndexByDisplay(_currentColumn)
                     gdiCellRect.X += GetColumnWidth(colIndex)
                 Else
                     ' hidden column: only count the rows that fit, with the same test as a shown
                     ' column
-                    While _footerPadding < GetRowCount() AndAlso (gdiCellRect.Y + GetRowHeight(_footerPadding) - PrintUnitY <= PagHeight OrElse gdiCellRect.Y = rowsTop)
-                        If IsRowShown(_footerPadding) Then
-                            gdiCellRect.Height = GetRowHeight(_footerPadding)
-                            gdiCellRect.Y += GetRowHeight(_footerPadding)
+                    While _currentRow < GetRowCount() AndAlso (gdiCellRect.Y + GetRowHeight(_currentRow) - PrintUnitY <= PagHeight OrElse gdiCellRect.Y = rowsTop)
+                        If IsRowShown(_currentRow) Then
+                            gdiCellRect.Height = GetRowHeight(_currentRow)
+                            gdiCellRect.Y += GetRowHeight(_currentRow)
                         End If
-                        _footerPadding += 1
+                        _currentRow += 1
                     End While
                 End If
 
-                _headerPadding += 1
+                _currentColumn += 1
                 ' Set the next column's width for the loop test; a hidden column counts as 0.
-                If _headerPadding < _itemCount Then
-                    colIndex = GetColumnIndexByDisplay(_headerPadding)
+                If _currentColumn < _columnCount Then
+                    colIndex = GetColumnIndexByDisplay(_currentColumn)
                     If IsColumnVisible(colIndex) Then
                         gdiCellRect.Width = GetColumnWidth(colIndex)
                     Else
@@ -747,10 +748,10 @@ Partial Public Class PrintPreview
                 End If
                 blnFirstColumn = False
                 ' Each further column on this page restarts at the page's first row. After the
-                ' last column nothing is set back, so _footerPadding keeps the row where that
+                ' last column nothing is set back, so _currentRow keeps the row where that
                 ' column stopped and becomes the next page's starting row.
-                If _headerPadding < _itemCount Then
-                    _footerPadding = ystart
+                If _currentColumn < _columnCount Then
+                    _currentRow = firstRow
                     blnMoreColumns = True
                 Else
                     blnMoreColumns = False
@@ -758,12 +759,12 @@ Partial Public Class PrintPreview
             End While
 
             ' check if we need to continue printing (more columns left, more rows left)
-            If _footerPadding >= GetRowCount() Then
+            If _currentRow >= GetRowCount() Then
                 blnMoreRows = False
             Else
                 blnMoreRows = True
                 If Not blnMoreColumns Then
-                    _headerPadding = 0
+                    _currentColumn = 0
                 End If
             End If
 

@@ -34,18 +34,18 @@ Partial Public Class PrintPreview
 #Region "Common Declarations"
 	Private _initialized As Boolean = False
 	Private _currentCharPosition As Integer = 0
-	Private _itemCount As Integer = 0
-	Private _extraSpacing As Integer = 0
+	Private _columnCount As Integer = 0
+	Private _columnHeaderHeight As Integer = 0
 	Private _contentControl As System.Object = Nothing
 	Private _controlType As ControlTypeEnum = ControlTypeEnum.ctUnsupported
 	Private _scrollOffsetX As Integer = 0
 	Private _scrollOffsetY As Integer = 0
-	Private _pageIndex As Integer = 0
+	Private _treeShiftLevel As Integer = 0
 	Private _documentName As String = ""
 	Private _headerLeftText As String = ""
 	Private _headerRightText As String = ""
-	Private _headerPadding As Integer = 0
-	Private _footerPadding As Integer = 0
+	Private _currentColumn As Integer = 0
+	Private _currentRow As Integer = 0
 	Private _pageCount As Integer = 0
 	Private _showPageNumbers As Boolean = True
 	Private _footerColor As System.Drawing.Color = System.Drawing.Color.Black
@@ -61,14 +61,14 @@ Partial Public Class PrintPreview
 	Private _headerHeight As Integer = 0
 	Private _headerPosition As HeaderFooterPositionEnum = HeaderFooterPositionEnum.hfpCenter
 	Private _headerText As String = ""
-	Private _pageNumberSpacing As Integer = 0
+	Private _rowAreaHeight As Integer = 0
 	''' <summary>
 	''' Margins are in hundredths of an inch, so 45 on every side leaves 0.45 inch, about 11.4 mm,
 	''' around the printable area.
 	''' </summary>
 	Private _pageMargins As Margins = New Margins(45, 45, 45, 45)
 	''' <summary>
-	''' The page number starts at 1, while _pageIndex above starts at 0.
+	''' The page number starts at 1.
 	''' </summary>
 	Private _currentPageNumber As Integer = 1
 	Private _pageNumberColor As System.Drawing.Color = System.Drawing.Color.Black
@@ -81,10 +81,10 @@ Partial Public Class PrintPreview
 	''' </summary>
 	Private _pagesAcross As Integer = 1
 	Private _pagesDown As Integer = 1
-	Private _fallbackColumnWidth As Integer = 0
+	Private _printableWidth As Integer = 0
 	Private _isDirty As Boolean = False
 	Private _beginPrintRaised As Boolean = False
-	Private _columnOffset As Integer = 0
+	Private _rowCount As Integer = 0
 	Private _rowOffset As Integer = 0
 	Private _dragStartX As Integer = 0
 	Private _characterCount As Integer = 0
