@@ -480,7 +480,7 @@ Namespace Brarevia.NetPrint
         ' ****
         Private Sub ApplyAlignment(ByVal alignment As PrintPreview.CellAlignment, ByRef sfText As System.Drawing.StringFormat)
 
-            ' Values not listed leave sfText as it was. None and OptionSixteen give the same
+            ' Values not listed leave sfText as it was. None and MiddleLeft give the same
             ' result.
             Select Case alignment
 
@@ -488,39 +488,39 @@ Namespace Brarevia.NetPrint
                     sfText.Alignment = Drawing.StringAlignment.Near
                     sfText.LineAlignment = Drawing.StringAlignment.Center
 
-                Case PrintPreview.CellAlignment.OptionOne
+                Case PrintPreview.CellAlignment.TopLeft
                     sfText.Alignment = Drawing.StringAlignment.Near
                     sfText.LineAlignment = Drawing.StringAlignment.Near
 
-                Case PrintPreview.CellAlignment.OptionTwo
+                Case PrintPreview.CellAlignment.TopCenter
                     sfText.Alignment = Drawing.StringAlignment.Center
                     sfText.LineAlignment = Drawing.StringAlignment.Near
 
-                Case PrintPreview.CellAlignment.OptionFour
+                Case PrintPreview.CellAlignment.TopRight
                     sfText.Alignment = Drawing.StringAlignment.Far
                     sfText.LineAlignment = Drawing.StringAlignment.Near
 
-                Case PrintPreview.CellAlignment.OptionSixteen
+                Case PrintPreview.CellAlignment.MiddleLeft
                     sfText.Alignment = Drawing.StringAlignment.Near
                     sfText.LineAlignment = Drawing.StringAlignment.Center
 
-                Case PrintPreview.CellAlignment.OptionThirtyTwo
+                Case PrintPreview.CellAlignment.MiddleCenter
                     sfText.Alignment = Drawing.StringAlignment.Center
                     sfText.LineAlignment = Drawing.StringAlignment.Center
 
-                Case PrintPreview.CellAlignment.OptionSixtyFour
+                Case PrintPreview.CellAlignment.MiddleRight
                     sfText.Alignment = Drawing.StringAlignment.Far
                     sfText.LineAlignment = Drawing.StringAlignment.Center
 
-                Case PrintPreview.CellAlignment.OptionTwoFiftySix
+                Case PrintPreview.CellAlignment.BottomLeft
                     sfText.Alignment = Drawing.StringAlignment.Near
                     sfText.LineAlignment = Drawing.StringAlignment.Far
 
-                Case PrintPreview.CellAlignment.OptionFiveTwelve
+                Case PrintPreview.CellAlignment.BottomCenter
                     sfText.Alignment = Drawing.StringAlignment.Center
                     sfText.LineAlignment = Drawing.StringAlignment.Far
 
-                Case PrintPreview.CellAlignment.OptionTenTwentyFour
+                Case PrintPreview.CellAlignment.BottomRight
                     sfText.Alignment = Drawing.StringAlignment.Far
                     sfText.LineAlignment = Drawing.StringAlignment.Far
 

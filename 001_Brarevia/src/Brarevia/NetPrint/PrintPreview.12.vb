@@ -426,39 +426,39 @@ End Enum
     ''' </summary>
     Private Enum CellAlignment As Integer
         None = 0
-        OptionOne = 1
-        OptionTwo = 2
-        OptionFour = 4
-        OptionSixteen = 16
-        OptionThirtyTwo = 32
-        OptionSixtyFour = 64
-        OptionTwoFiftySix = 256
-        OptionFiveTwelve = 512
-        OptionTenTwentyFour = 1024
+        TopLeft = 1
+        TopCenter = 2
+        TopRight = 4
+        MiddleLeft = 16
+        MiddleCenter = 32
+        MiddleRight = 64
+        BottomLeft = 256
+        BottomCenter = 512
+        BottomRight = 1024
     End Enum
 
     ''' <summary>
-    ''' None is 0, so an uninitialized field of this type reads as None.
+    ''' NotSet is 0, so an uninitialized field of this type reads as NotSet.
     ''' </summary>
     Private Enum DisplayMode As Integer
-        None = 0
+        NotSet = 0
         Normal = 1
-        FitToPage = 2
-        Stretch = 3
+        Stretch = 2
+        Zoom = 3
     End Enum
 
     ''' <summary>
     ''' Values run 0 to 7 with no gaps.
     ''' </summary>
-    Private Enum ButtonKind As Integer
-        First = 0
-        Previous = 1
-        [Next] = 2
-        Last = 3
-        ZoomIn = 4
-        ZoomOut = 5
-        Print = 6
-        Close = 7
+    Private Enum ColumnKind As Integer
+        TextBox = 0
+        ComboBox = 1
+        CheckBox = 2
+        ListItem = 3
+        Button = 4
+        Image = 5
+        Link = 6
+        TreeNode = 7
     End Enum
 
     ''' <summary>
@@ -466,10 +466,10 @@ End Enum
     ''' depends on the numbers 0 to 3, not on this order.
     ''' </summary>
     Private Enum GridBorder As Integer
-        Solid2 = 0
-        Finished = 3
-        Printing = 1
-        Previewing = 2
+        All = 0
+        Horizontal = 3
+        None = 1
+        Vertical = 2
     End Enum
 
     Private Structure CharRange

@@ -8,14 +8,14 @@ Namespace Brarevia.NetPrint
 
         ''' <summary>
         ''' Maps a column's alignment to CellAlignment. Only DataGridView reads intRow; DataGrid and
-        ''' ListView go by column alone. Any other control type keeps OptionSixteen.
+        ''' ListView go by column alone. Any other control type keeps MiddleLeft.
         ''' </summary>
         Private Function GetColumnAlignment(ByVal intRow As Integer, ByVal intColumn As Integer) As CellAlignment
 
             Dim enmAlignment As HorizontalAlignment
-            GetColumnAlignment = CellAlignment.OptionSixteen
+            GetColumnAlignment = CellAlignment.MiddleLeft
             ' This stays Left when the DataGrid has no table style, so such grids report
-            ' OptionOne.
+            ' TopLeft.
             enmAlignment = HorizontalAlignment.Left
 
             If TypeOf (Me._contentControl) Is DataGrid Then
@@ -32,15 +32,15 @@ Namespace Brarevia.NetPrint
                 End If
 
                 ' DataGrid results use the values the DataGridView Top* alignments map to
-                ' (OptionOne, OptionTwo, OptionFour). ListView below uses the Middle* values
+                ' (TopLeft, TopCenter, TopRight). ListView below uses the Middle* values
                 ' instead.
                 Select Case enmAlignment
                     Case HorizontalAlignment.Center
-                        GetColumnAlignment = CellAlignment.OptionTwo
+                        GetColumnAlignment = CellAlignment.TopCenter
                     Case HorizontalAlignment.Left
-                        GetColumnAlignment = CellAlignment.OptionOne
+                        GetColumnAlignment = CellAlignment.TopLeft
                     Case HorizontalAlignment.Right
-                        GetColumnAlignment = CellAlignment.OptionFour
+                        GetColumnAlignment = CellAlignment.TopRight
                 End Select
             ElseIf TypeOf (Me._contentControl) Is DataGridView Then
                 Dim objDataGridView As DataGridView = CType(Me._contentControl, DataGridView)
@@ -49,48 +49,48 @@ Namespace Brarevia.NetPrint
                 ' column and grid defaults, so a cell with no style of its own still resolves.
                 Select Case objDataGridView(intColumn, intRow).InheritedStyle.Alignment
                     Case DataGridViewContentAlignment.BottomCenter
-                        GetColumnAlignment = CellAlignment.OptionFiveTwelve
+                        GetColumnAlignment = CellAlignment.BottomCenter
 
                     Case DataGridViewContentAlignment.BottomLeft
-                        GetColumnAlignment = CellAlignment.OptionTwoFiftySix
+                        GetColumnAlignment = CellAlignment.BottomLeft
 
                     Case DataGridViewContentAlignment.BottomRight
-                        GetColumnAlignment = CellAlignment.OptionTenTwentyFour
+                        GetColumnAlignment = CellAlignment.BottomRight
 
                     Case DataGridViewContentAlignment.MiddleCenter
-                        GetColumnAlignment = CellAlignment.OptionThirtyTwo
+                        GetColumnAlignment = CellAlignment.MiddleCenter
 
                     Case DataGridViewContentAlignment.MiddleLeft
-                        GetColumnAlignment = CellAlignment.OptionSixteen
+                        GetColumnAlignment = CellAlignment.MiddleLeft
 
                     Case DataGridViewContentAlignment.MiddleRight
-                        GetColumnAlignment = CellAlignment.OptionSixtyFour
+                        GetColumnAlignment = CellAlignment.MiddleRight
 
                     ' NotSet yields None here, but GetCellAlignment turns NotSet into
-                    ' OptionSixteen. Callers that rely on either result must not swap the two
+                    ' MiddleLeft. Callers that rely on either result must not swap the two
                     ' methods.
                     Case DataGridViewContentAlignment.NotSet
                         GetColumnAlignment = CellAlignment.None
 
                     Case DataGridViewContentAlignment.TopCenter
-                        GetColumnAlignment = CellAlignment.OptionTwo
+                        GetColumnAlignment = CellAlignment.TopCenter
 
                     Case DataGridViewContentAlignment.TopLeft
-                        GetColumnAlignment = CellAlignment.OptionOne
+                        GetColumnAlignment = CellAlignment.TopLeft
 
                     Case DataGridViewContentAlignment.TopRight
-                        GetColumnAlignment = CellAlignment.OptionFour
+                        GetColumnAlignment = CellAlignment.TopRight
                 End Select
             ElseIf TypeOf (Me._contentControl) Is ListView Then
                 Dim objListView As ListView = CType(Me._contentControl, ListView)
 
                 Select Case objListView.Columns(intColumn).TextAlign
                     Case HorizontalAlignment.Center
-                        GetColumnAlignment = CellAlignment.OptionThirtyTwo
+                        GetColumnAlignment = CellAlignment.MiddleCenter
                     Case HorizontalAlignment.Left
-                        GetColumnAlignment = CellAlignment.OptionSixteen
+                        GetColumnAlignment = CellAlignment.MiddleLeft
                     Case HorizontalAlignment.Right
-                        GetColumnAlignment = CellAlignment.OptionSixtyFour
+                        GetColumnAlignment = CellAlignment.MiddleRight
                 End Select
             End If
 
@@ -167,12 +167,12 @@ Namespace Brarevia.NetPrint
         End Function
 
         ''' <summary>
-        ''' Returns Printing for any control without a gridline setting, including list boxes and
+        ''' Returns None for any control without a gridline setting, including list boxes and
         ''' tree views, which never change it.
         ''' </summary>
         Private Function GetGridBorder() As GridBorder
 
-            GetGridBorder = GridBorder.Printing
+            GetGridBorder = GridBorder.None
 
             If TypeOf (Me._contentControl) Is DataGrid Then
                 Dim objDataGrid As DataGrid = CType(Me._contentControl, DataGrid)
@@ -184,37 +184,37 @@ Namespace Brarevia.NetPrint
                 ' read only when no style matches.
                 If Not objTableStyle Is Nothing Then
                     If objTableStyle.GridLineStyle = DataGridLineStyle.Solid Then
-                        GetGridBorder = GridBorder.Solid2
+                        GetGridBorder = GridBorder.All
                     End If
                 Else
                     If objDataGrid.GridLineStyle = DataGridLineStyle.Solid Then
-                        GetGridBorder = GridBorder.Solid2
+                        GetGridBorder = GridBorder.All
                     End If
                 End If
             ElseIf TypeOf (Me._contentControl) Is DataGridView Then
                 Dim objDataGridView As DataGridView = CType(Me._contentControl, DataGridView)
 
-                ' Single-direction styles map by direction: vertical gives Previewing and
-                ' horizontal gives Finished. Single, Sunken, Raised and any other value fall to
-                ' Solid2.
+                ' Single-direction styles map by direction: vertical gives Vertical and
+                ' horizontal gives Horizontal. Single, Sunken, Raised and any other value fall to
+                ' All.
                 Select Case objDataGridView.CellBorderStyle
                     Case DataGridViewCellBorderStyle.None
-                        GetGridBorder = GridBorder.Printing
+                        GetGridBorder = GridBorder.None
 
                     Case DataGridViewCellBorderStyle.SingleVertical, DataGridViewCellBorderStyle.SunkenVertical, DataGridViewCellBorderStyle.RaisedVertical
-                        GetGridBorder = GridBorder.Previewing
+                        GetGridBorder = GridBorder.Vertical
 
                     Case DataGridViewCellBorderStyle.SingleHorizontal, DataGridViewCellBorderStyle.SunkenHorizontal, DataGridViewCellBorderStyle.RaisedHorizontal
-                        GetGridBorder = GridBorder.Finished
+                        GetGridBorder = GridBorder.Horizontal
 
                     Case Else
-                        GetGridBorder = GridBorder.Solid2
+                        GetGridBorder = GridBorder.All
                 End Select
             ElseIf TypeOf (Me._contentControl) Is ListView Then
                 Dim objListView As ListView = CType(Me._contentControl, ListView)
 
                 If objListView.GridLines Then
-                    GetGridBorder = GridBorder.Solid2
+                    GetGridBorder = GridBorder.All
                 End If
             End If
 
@@ -479,12 +479,12 @@ Namespace Brarevia.NetPrint
         End Function
 
         ''' <summary>
-        ''' Unlike GetColumnAlignment, NotSet and unlisted values become OptionSixteen here. Every
-        ''' control other than DataGridView also returns OptionSixteen.
+        ''' Unlike GetColumnAlignment, NotSet and unlisted values become MiddleLeft here. Every
+        ''' control other than DataGridView also returns MiddleLeft.
         ''' </summary>
         Private Function GetCellAlignment(ByVal intRow As Integer, ByVal intColumn As Integer) As CellAlignment
 
-            GetCellAlignment = CellAlignment.OptionSixteen
+            GetCellAlignment = CellAlignment.MiddleLeft
 
             If TypeOf (Me._contentControl) Is DataGridView Then
                 Dim objDataGridView As DataGridView = CType(Me._contentControl, DataGridView)
@@ -492,37 +492,37 @@ Namespace Brarevia.NetPrint
                 ' The indexer takes the column first, then the row.
                 Select Case objDataGridView.Item(intColumn, intRow).InheritedStyle.Alignment
                     Case DataGridViewContentAlignment.BottomLeft
-                        GetCellAlignment = CellAlignment.OptionTwoFiftySix
+                        GetCellAlignment = CellAlignment.BottomLeft
 
                     Case DataGridViewContentAlignment.BottomCenter
-                        GetCellAlignment = CellAlignment.OptionFiveTwelve
+                        GetCellAlignment = CellAlignment.BottomCenter
 
                     Case DataGridViewContentAlignment.BottomRight
-                        GetCellAlignment = CellAlignment.OptionTenTwentyFour
+                        GetCellAlignment = CellAlignment.BottomRight
 
                     Case DataGridViewContentAlignment.MiddleLeft
-                        GetCellAlignment = CellAlignment.OptionSixteen
+                        GetCellAlignment = CellAlignment.MiddleLeft
 
                     Case DataGridViewContentAlignment.MiddleCenter
-                        GetCellAlignment = CellAlignment.OptionThirtyTwo
+                        GetCellAlignment = CellAlignment.MiddleCenter
 
                     Case DataGridViewContentAlignment.MiddleRight
-                        GetCellAlignment = CellAlignment.OptionSixtyFour
+                        GetCellAlignment = CellAlignment.MiddleRight
 
                     Case DataGridViewContentAlignment.TopLeft
-                        GetCellAlignment = CellAlignment.OptionOne
+                        GetCellAlignment = CellAlignment.TopLeft
 
                     Case DataGridViewContentAlignment.TopCenter
-                        GetCellAlignment = CellAlignment.OptionTwo
+                        GetCellAlignment = CellAlignment.TopCenter
 
                     Case DataGridViewContentAlignment.TopRight
-                        GetCellAlignment = CellAlignment.OptionFour
+                        GetCellAlignment = CellAlignment.TopRight
 
                     Case DataGridViewContentAlignment.NotSet
-                        GetCellAlignment = CellAlignment.OptionSixteen
+                        GetCellAlignment = CellAlignment.MiddleLeft
 
                     Case Else
-                        GetCellAlignment = CellAlignment.OptionSixteen
+                        GetCellAlignment = CellAlignment.MiddleLeft
                 End Select
             End If
 
@@ -539,21 +539,19 @@ Namespace Brarevia.NetPrint
             If TypeOf (Me._contentControl) Is DataGridView Then
                 Dim objDataGridView As DataGridView = CType(Me._contentControl, DataGridView)
 
-                ' NotSet gives None, and a value not listed keeps Normal. Stretch maps to
-                ' FitToPage and Zoom maps to Stretch, so the names on the two sides do not line
-                ' up.
+                ' A value not listed keeps Normal.
                 Select Case CType(objDataGridView.Item(intColumn, intRow), DataGridViewImageCell).ImageLayout
                     Case DataGridViewImageCellLayout.Normal
                         GetImageLayout = DisplayMode.Normal
 
                     Case DataGridViewImageCellLayout.NotSet
-                        GetImageLayout = DisplayMode.None
+                        GetImageLayout = DisplayMode.NotSet
 
                     Case DataGridViewImageCellLayout.Stretch
-                        GetImageLayout = DisplayMode.FitToPage
+                        GetImageLayout = DisplayMode.Stretch
 
                     Case DataGridViewImageCellLayout.Zoom
-                        GetImageLayout = DisplayMode.Stretch
+                        GetImageLayout = DisplayMode.Zoom
                 End Select
             End If
 

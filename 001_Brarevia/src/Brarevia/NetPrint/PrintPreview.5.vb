@@ -118,9 +118,9 @@ Partial Public Class PrintPreview
             objResult = CType(_contentControl, DataGridView).Item(iColumn, iRow).Value
 
             ' now turnit into a boolean value
-            If GetColumnType(iColumn) = ButtonKind.Next Then
+            If GetColumnType(iColumn) = ColumnKind.CheckBox Then
 
-                ' Column kind Next marks a check-box column, so the raw value is turned into a
+                ' Column kind CheckBox marks a check-box column, so the raw value is turned into a
                 ' Boolean. Nothing or DBNull gives False. A number is True when it is nonzero
                 ' after conversion to Integer, so "0" gives False and "5" gives True. The text
                 ' "true" in any letter case gives True. Any other text goes through Val, so "2
@@ -335,15 +335,15 @@ Partial Public Class PrintPreview
             End If
 
             ' Horizontal-only alignments map to the same members as the DataGridView Middle cases;
-            ' for example, Center and MiddleCenter both give OptionThirtyTwo. A DataGrid with no
-            ' table style stays Left and so gets OptionSixteen.
+            ' for example, Center and MiddleCenter both give MiddleCenter. A DataGrid with no
+            ' table style stays Left and so gets MiddleLeft.
             Select Case catHeader
                 Case HorizontalAlignment.Center
-                    chaAlign = CellAlignment.OptionThirtyTwo
+                    chaAlign = CellAlignment.MiddleCenter
                 Case HorizontalAlignment.Right
-                    chaAlign = CellAlignment.OptionSixtyFour
+                    chaAlign = CellAlignment.MiddleRight
                 Case HorizontalAlignment.Left
-                    chaAlign = CellAlignment.OptionSixteen
+                    chaAlign = CellAlignment.MiddleLeft
             End Select
 
         ElseIf TypeOf _contentControl Is DataGridView Then
@@ -351,25 +351,25 @@ Partial Public Class PrintPreview
             ' governs the whole printed column rather than each cell's own style.
             Select Case CType(_contentControl, DataGridView).Columns(iColumn).HeaderCell.InheritedStyle.Alignment
                 Case DataGridViewContentAlignment.BottomCenter
-                    chaAlign = CellAlignment.OptionFiveTwelve
+                    chaAlign = CellAlignment.BottomCenter
                 Case DataGridViewContentAlignment.BottomLeft
-                    chaAlign = CellAlignment.OptionTwoFiftySix
+                    chaAlign = CellAlignment.BottomLeft
                 Case DataGridViewContentAlignment.BottomRight
-                    chaAlign = CellAlignment.OptionTenTwentyFour
+                    chaAlign = CellAlignment.BottomRight
                 Case DataGridViewContentAlignment.MiddleCenter
-                    chaAlign = CellAlignment.OptionThirtyTwo
+                    chaAlign = CellAlignment.MiddleCenter
                 Case DataGridViewContentAlignment.MiddleLeft
-                    chaAlign = CellAlignment.OptionSixteen
+                    chaAlign = CellAlignment.MiddleLeft
                 Case DataGridViewContentAlignment.MiddleRight
-                    chaAlign = CellAlignment.OptionSixtyFour
+                    chaAlign = CellAlignment.MiddleRight
                 Case DataGridViewContentAlignment.NotSet
                     chaAlign = CellAlignment.None
                 Case DataGridViewContentAlignment.TopCenter
-                    chaAlign = CellAlignment.OptionTwo
+                    chaAlign = CellAlignment.TopCenter
                 Case DataGridViewContentAlignment.TopLeft
-                    chaAlign = CellAlignment.OptionOne
+                    chaAlign = CellAlignment.TopLeft
                 Case DataGridViewContentAlignment.TopRight
-                    chaAlign = CellAlignment.OptionFour
+                    chaAlign = CellAlignment.TopRight
             End Select
 
         ElseIf TypeOf _contentControl Is ListView Then
@@ -379,11 +379,11 @@ Partial Public Class PrintPreview
 
             Select Case catHeader
                 Case HorizontalAlignment.Center
-                    chaAlign = CellAlignment.OptionThirtyTwo
+                    chaAlign = CellAlignment.MiddleCenter
                 Case HorizontalAlignment.Left
-                    chaAlign = CellAlignment.OptionSixteen
+                    chaAlign = CellAlignment.MiddleLeft
                 Case HorizontalAlignment.Right
-                    chaAlign = CellAlignment.OptionSixtyFour
+                    chaAlign = CellAlignment.MiddleRight
 
             End Select
         End If
@@ -391,10 +391,10 @@ Partial Public Class PrintPreview
         Return chaAlign
     End Function
 
-    Private Function GetColumnType(ByVal iColumn As Integer) As ButtonKind
-        ' First is the default kind, kept by ListBox rows and by any type not matched below. Next
-        ' marks check-box columns, and GetCellValue converts those to Boolean.
-        Dim ctType As ButtonKind = ButtonKind.First
+    Private Function GetColumnType(ByVal iColumn As Integer) As ColumnKind
+        ' TextBox is the default kind, kept by ListBox rows and by any type not matched below.
+        ' CheckBox marks check-box columns, and GetCellValue converts those to Boolean.
+        Dim ctType As ColumnKind = ColumnKind.TextBox
         Dim typeColumn As Type = Nothing
 
         If TypeOf _contentControl Is DataGrid Then
@@ -418,33 +418,33 @@ Partial Public Class PrintPreview
             End If
 
             ' Without a table style, the type tested is that of a DataColumn, which matches
-            ' neither grid column style, so the kind stays First.
+            ' neither grid column style, so the kind stays TextBox.
             If typeColumn Is GetType(DataGridTextBoxColumn) Then
-                ctType = ButtonKind.First
+                ctType = ColumnKind.TextBox
             ElseIf typeColumn Is GetType(DataGridBoolColumn) Then
-                ctType = ButtonKind.Next
+                ctType = ColumnKind.CheckBox
             End If
 
         ElseIf TypeOf _contentControl Is DataGridView Then
             Dim dgvData As DataGridView = _contentControl
 
             If dgvData.Columns(iColumn).CellType Is GetType(DataGridViewTextBoxCell) Then
-                ctType = ButtonKind.First
+                ctType = ColumnKind.TextBox
 
             ElseIf dgvData.Columns(iColumn).CellType Is GetType(DataGridViewButtonCell) Then
-                ctType = ButtonKind.ZoomIn
+                ctType = ColumnKind.Button
 
             ElseIf dgvData.Columns(iColumn).CellType Is GetType(DataGridViewComboBoxCell) Then
-                ctType = ButtonKind.Previous
+                ctType = ColumnKind.ComboBox
 
             ElseIf dgvData.Columns(iColumn).CellType Is GetType(DataGridViewCheckBoxCell) Then
-                ctType = ButtonKind.Next
+                ctType = ColumnKind.CheckBox
 
             ElseIf dgvData.Columns(iColumn).CellType Is GetType(DataGridViewImageCell) Then
-                ctType = ButtonKind.ZoomOut
+                ctType = ColumnKind.Image
 
             ElseIf dgvData.Columns(iColumn).CellType Is GetType(DataGridViewLinkCell) Then
-                ctType = ButtonKind.Print
+                ctType = ColumnKind.Link
 
             End If
 
@@ -453,14 +453,14 @@ Partial Public Class PrintPreview
             Dim lvwList As ListView = _contentControl
 
             If iColumn = 0 Then
-                ctType = ButtonKind.Last
+                ctType = ColumnKind.ListItem
             End If
 
         ElseIf TypeOf _contentControl Is CheckedListBox Then
-            ctType = ButtonKind.Last
+            ctType = ColumnKind.ListItem
 
         ElseIf TypeOf _contentControl Is TreeView Then
-            ctType = ButtonKind.Close
+            ctType = ColumnKind.TreeNode
 
         End If
 

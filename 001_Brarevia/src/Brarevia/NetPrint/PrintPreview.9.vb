@@ -56,7 +56,7 @@ Partial Public Class PrintPreview
         Try
             Dim blnFirstColumn As Boolean
             Dim blnFirstRow As Boolean
-            Dim colType As ButtonKind
+            Dim colType As ColumnKind
 
             PrintUnitX = ev.MarginBounds.Left        ' X starting printing position for this page
             PrintUnitY = ev.MarginBounds.Top        ' Y starting printing position for this page
@@ -266,22 +266,22 @@ Partial Public Class PrintPreview
                             gdiCellBrush.Color = GetCellBackColor(_currentRow, colIndex)
                             ev.Graphics.FillRectangle(gdiCellBrush, gdiCellRect)
 
-                            ' Solid2 draws each cell's full rectangle. Previewing draws the
+                            ' All draws each cell's full rectangle. Vertical draws the
                             ' vertical edges of each cell, the top edge only on a column's first
-                            ' row, and a bottom line after the column's last row. Finished draws
+                            ' row, and a bottom line after the column's last row. Horizontal draws
                             ' the horizontal edges, the left edge only in the page's first column,
                             ' and the right edge after the cell is filled.
                             Select Case GetGridBorder()
-                                Case GridBorder.Solid2
+                                Case GridBorder.All
                                     ev.Graphics.DrawRectangle(gdiGridPen, gdiCellRect)
-                                Case GridBorder.Previewing
+                                Case GridBorder.Vertical
                                     ev.Graphics.DrawLine(gdiGridPen, gdiCellRect.X, gdiCellRect.Y, gdiCellRect.X, gdiCellRect.Y + gdiCellRect.Height)
                                     ev.Graphics.DrawLine(gdiGridPen, gdiCellRect.X + gdiCellRect.Width, gdiCellRect.Y, gdiCellRect.X + gdiCellRect.Width, gdiCellRect.Y + gdiCellRect.Height)
                                     If blnFirstRow Then
                                         ev.Graphics.DrawLine(gdiGridPen, gdiCellRect.X, gdiCellRect.Y, gdiCellRect.X + gdiCellRect.Width, gdiCellRect.Y)
                                         blnFirstRow = False
                                     End If
-                                Case GridBorder.Finished
+                                Case GridBorder.Horizontal
                                     ev.Graphics.DrawLine(gdiGridPen, gdiCellRect.X, gdiCellRect.Y, gdiCellRect.X + gdiCellRect.Width, gdiCellRect.Y)
                                     ev.Graphics.DrawLine(gdiGridPen, gdiCellRect.X, gdiCellRect.Y + gdiCellRect.Height, gdiCellRect.X + gdiCellRect.Width, gdiCellRect.Y + gdiCellRect.Height)
                                     If blnFirstColumn Then
@@ -297,7 +297,7 @@ Partial Public Class PrintPreview
                             colType = GetColumnType(colIndex)
 
                             Select Case colType
-                                Case ButtonKind.Close
+                                Case ColumnKind.TreeNode
                                     ' tree column
                                     nodeLevel = GetNodeLevel(_currentRow)
                                     treeIndent = GetTreeIndent()
@@ -524,10 +524,10 @@ Partial Public Class PrintPreview
                                     gdiRect = New Rectangle(TempX, TempY, gdiCellRect.Right - TempX, gdiCellRect.Bottom - TempY)
                                     ev.Graphics.DrawString(GetCellText(_currentRow, colIndex), GetCellFont(_currentRow, colIndex), gdiCellBrush, gdiRect, strFormat)
 
-                                ' Next centres the check box in the cell and draws nothing else.
-                                ' Last places the check box 3 units in from the left, followed by
-                                ' the image and the text.
-                                Case ButtonKind.Next, ButtonKind.Last
+                                ' CheckBox centres the check box in the cell and draws nothing
+                                ' else. ListItem places the check box 3 units in from the left,
+                                ' followed by the image and the text.
+                                Case ColumnKind.CheckBox, ColumnKind.ListItem
                                     TempX = gdiCellRect.X
                                     TempY = gdiCellRect.Y
                                     If IsCheckBoxColumn(colIndex) Then
@@ -540,7 +540,7 @@ Partial Public Class PrintPreview
                                         End If
                                         fltWidth = SystemInformation.MenuCheckSize.Width
                                         fltHeight = SystemInformation.MenuCheckSize.Height
-                                        If colType = ButtonKind.Next Then
+                                        If colType = ColumnKind.CheckBox Then
                                             TempX = gdiCellRect.X + CInt(gdiCellRect.Width / 2 - fltWidth / 2)
                                             TempY = gdiCellRect.Y + CInt(gdiCellRect.Height / 2 - fltHeight / 2)
                                         Else
@@ -550,7 +550,7 @@ Partial Public Class PrintPreview
                                         ControlPaint.DrawCheckBox(ev.Graphics, TempX, TempY, CInt(fltWidth), CInt(fltHeight), gdiCheckBoxState)
                                         TempX = TempX + CInt(fltWidth) + 3
                                     End If
-                                    If colType = ButtonKind.Last Then
+                                    If colType = ColumnKind.ListItem Then
                                         imagCell = GetCellImage(_currentRow, colIndex)
                                         If imagCell IsNot Nothing Then
                                             fltWidth = imagCell.Width
@@ -571,13 +571,13 @@ Partial Public Class PrintPreview
                                         ev.Graphics.DrawString(GetCellText(_currentRow, colIndex), GetCellFont(_currentRow, colIndex), gdiCellBrush, gdiRect, strFormat)
                                     End If
 
-                                Case ButtonKind.ZoomOut
+                                Case ColumnKind.Image
                                     ' image column
                                     imagCell = GetCellImage(_currentRow, colIndex)
                                     If imagCell IsNot Nothing Then
                                         TempX = gdiCellRect.X
                                         TempY = gdiCellRect.Y
-                                        ' The clip is saved because the Normal and None layouts
+                                        ' The clip is saved because the Normal and NotSet layouts
                                         ' draw at natural size with the clip set to the cell,
                                         ' which cuts off any overhang. The saved clip is restored
                                         ' right after drawing.
@@ -585,50 +585,50 @@ Partial Public Class PrintPreview
                                         ' released first.
                                         If gdiOldClip IsNot Nothing Then gdiOldClip.Dispose()
                                         gdiOldClip = ev.Graphics.Clip
-                                        If GetImageLayout(_currentRow, colIndex) = DisplayMode.Normal OrElse GetImageLayout(_currentRow, colIndex) = DisplayMode.None Then
+                                        If GetImageLayout(_currentRow, colIndex) = DisplayMode.Normal OrElse GetImageLayout(_currentRow, colIndex) = DisplayMode.NotSet Then
                                             Select Case GetColumnAlignment(_currentRow, colIndex)
                                                 Case CellAlignment.None
                                                     TempX = gdiCellRect.X
                                                     TempY = CInt(gdiCellRect.Y + gdiCellRect.Height / 2 - imagCell.Height / 2)
-                                                Case CellAlignment.OptionOne
+                                                Case CellAlignment.TopLeft
                                                     TempX = gdiCellRect.X
                                                     TempY = gdiCellRect.Y
-                                                Case CellAlignment.OptionTwo
+                                                Case CellAlignment.TopCenter
                                                     TempX = CInt(gdiCellRect.X + gdiCellRect.Width / 2 - imagCell.Width / 2)
                                                     TempY = gdiCellRect.Y
-                                                Case CellAlignment.OptionFour
+                                                Case CellAlignment.TopRight
                                                     TempX = gdiCellRect.X + gdiCellRect.Width - imagCell.Width
                                                     TempY = gdiCellRect.Y
-                                                Case CellAlignment.OptionSixteen
+                                                Case CellAlignment.MiddleLeft
                                                     TempX = gdiCellRect.X
                                                     TempY = CInt(gdiCellRect.Y + gdiCellRect.Height / 2 - imagCell.Height / 2)
-                                                Case CellAlignment.OptionThirtyTwo
+                                                Case CellAlignment.MiddleCenter
                                                     TempX = CInt(gdiCellRect.X + gdiCellRect.Width / 2 - imagCell.Width / 2)
                                                     TempY = CInt(gdiCellRect.Y + gdiCellRect.Height / 2 - imagCell.Height / 2)
-                                                Case CellAlignment.OptionFiveTwelve
+                                                Case CellAlignment.BottomCenter
                                                     TempX = CInt(gdiCellRect.X + gdiCellRect.Width / 2 - imagCell.Width / 2)
                                                     TempY = gdiCellRect.Y + gdiCellRect.Height - imagCell.Height
-                                                Case CellAlignment.OptionTenTwentyFour
+                                                Case CellAlignment.BottomRight
                                                     TempX = gdiCellRect.X + gdiCellRect.Width - imagCell.Width
                                                     TempY = gdiCellRect.Y + gdiCellRect.Height - imagCell.Height
-                                                Case CellAlignment.OptionSixtyFour
+                                                Case CellAlignment.MiddleRight
                                                     TempX = gdiCellRect.X + gdiCellRect.Width - imagCell.Width
                                                     TempY = CInt(gdiCellRect.Y + gdiCellRect.Height / 2 - imagCell.Height / 2)
-                                                Case CellAlignment.OptionTwoFiftySix
+                                                Case CellAlignment.BottomLeft
                                                     TempX = gdiCellRect.X
                                                     TempY = gdiCellRect.Y + gdiCellRect.Height - imagCell.Height
                                             End Select
                                             ev.Graphics.SetClip(gdiCellRect)
                                             ev.Graphics.DrawImage(imagCell, TempX, TempY, imagCell.Width, imagCell.Height)
                                             ev.Graphics.Clip = gdiOldClip
-                                        ElseIf GetImageLayout(_currentRow, colIndex) = DisplayMode.FitToPage Then
-                                            ' FitToPage fills the cell and does not keep the
+                                        ElseIf GetImageLayout(_currentRow, colIndex) = DisplayMode.Stretch Then
+                                            ' Stretch fills the cell and does not keep the
                                             ' image's aspect ratio.
                                             ev.Graphics.DrawImage(imagCell, gdiCellRect.Left, gdiCellRect.Top, gdiCellRect.Width, gdiCellRect.Height)
-                                        ElseIf GetImageLayout(_currentRow, colIndex) = DisplayMode.Stretch Then
+                                        ElseIf GetImageLayout(_currentRow, colIndex) = DisplayMode.Zoom Then
                                             fltWidth = 0
                                             fltHeight = 0
-                                            ' Stretch keeps the aspect ratio. Example: an image
+                                            ' Zoom keeps the aspect ratio. Example: an image
                                             ' 200 x 100 (ratio 0.5) in a 100 x 80 cell (ratio
                                             ' 0.8). Since 0.5 < 0.8, it is drawn 100 wide and 50
                                             ' high, then placed by the alignment.
@@ -645,31 +645,31 @@ Partial Public Class PrintPreview
                                                 Case CellAlignment.None
                                                     TempX = gdiCellRect.X
                                                     TempY = CInt(gdiCellRect.Y + gdiCellRect.Height / 2 - fltHeight / 2)
-                                                Case CellAlignment.OptionOne
+                                                Case CellAlignment.TopLeft
                                                     TempX = gdiCellRect.X
                                                     TempY = gdiCellRect.Y
-                                                Case CellAlignment.OptionTwo
+                                                Case CellAlignment.TopCenter
                                                     TempX = CInt(gdiCellRect.X + gdiCellRect.Width / 2 - fltWidth / 2)
                                                     TempY = gdiCellRect.Y
-                                                Case CellAlignment.OptionFour
+                                                Case CellAlignment.TopRight
                                                     TempX = CInt(gdiCellRect.X + gdiCellRect.Width - fltWidth)
                                                     TempY = gdiCellRect.Y
-                                                Case CellAlignment.OptionSixteen
+                                                Case CellAlignment.MiddleLeft
                                                     TempX = gdiCellRect.X
                                                     TempY = CInt(gdiCellRect.Y + gdiCellRect.Height / 2 - fltHeight / 2)
-                                                Case CellAlignment.OptionThirtyTwo
+                                                Case CellAlignment.MiddleCenter
                                                     TempX = CInt(gdiCellRect.X + gdiCellRect.Width / 2 - fltWidth / 2)
                                                     TempY = CInt(gdiCellRect.Y + gdiCellRect.Height / 2 - fltHeight / 2)
-                                                Case CellAlignment.OptionFiveTwelve
+                                                Case CellAlignment.BottomCenter
                                                     TempX = CInt(gdiCellRect.X + gdiCellRect.Width / 2 - fltWidth / 2)
                                                     TempY = CInt(gdiCellRect.Y + gdiCellRect.Height - fltHeight)
-                                                Case CellAlignment.OptionTenTwentyFour
+                                                Case CellAlignment.BottomRight
                                                     TempX = CInt(gdiCellRect.X + gdiCellRect.Width - fltWidth)
                                                     TempY = CInt(gdiCellRect.Y + gdiCellRect.Height - fltHeight)
-                                                Case CellAlignment.OptionSixtyFour
+                                                Case CellAlignment.MiddleRight
                                                     TempX = CInt(gdiCellRect.X + gdiCellRect.Width - fltWidth)
                                                     TempY = CInt(gdiCellRect.Y + gdiCellRect.Height / 2 - fltHeight / 2)
-                                                Case CellAlignment.OptionTwoFiftySix
+                                                Case CellAlignment.BottomLeft
                                                     TempX = gdiCellRect.X
                                                     TempY = CInt(gdiCellRect.Y + gdiCellRect.Height - fltHeight)
                                             End Select
@@ -677,7 +677,7 @@ Partial Public Class PrintPreview
                                         End If
                                     End If
 
-                                Case ButtonKind.Print
+                                Case ColumnKind.Link
                                     ' underlined text
                                     gdiCellRect.X += 2
                                     gdiCellRect.Width -= 4
@@ -699,7 +699,7 @@ Partial Public Class PrintPreview
                             End Select
 
                             ' print right edge line if this is the last column on the page
-                            If GetGridBorder() = GridBorder.Finished Then
+                            If GetGridBorder() = GridBorder.Horizontal Then
                                 If _currentColumn + 1 >= _columnCount Then
                                     ev.Graphics.DrawLine(gdiGridPen, gdiCellRect.X + gdiCellRect.Width, gdiCellRect.Y, gdiCellRect.X + gdiCellRect.Width, gdiCellRect.Y + gdiCellRect.Height)
                                 Else
@@ -715,7 +715,7 @@ Partial Public Class PrintPreview
                         ' Close the column with a bottom line once the next row would not fit or
                         ' the rows run out. The test uses the current cell's height, not the next
                         ' row's.
-                        If GetGridBorder() = GridBorder.Previewing Then
+                        If GetGridBorder() = GridBorder.Vertical Then
                             If gdiCellRect.Y + gdiCellRect.Height - PrintUnitY > PagHeight OrElse _currentRow >= GetRowCount() Then
                                 ev.Graphics.DrawLine(gdiGridPen, gdiCellRect.X, gdiCellRect.Y, gdiCellRect.X + gdiCellRect.Width, gdiCellRect.Y)
                             End If
