@@ -422,15 +422,13 @@ Namespace Brarevia.NetPrint
     <Category("NetPrint"), Description("Return True if print/preview is finished.")> _
     Public ReadOnly Property PrintFinished() As Boolean
       Get
-        ' Returns _isDirty.
-        Return Me._isDirty
+        Return Me._printFinished
       End Get
     End Property
 
     <Category("NetPrint"), Description("Return True if print/preview is started")> _
     Public ReadOnly Property PrintStarted() As Boolean
       Get
-        ' Returns _beginPrintRaised.
         Return Me._beginPrintRaised
       End Get
     End Property
@@ -439,10 +437,10 @@ Namespace Brarevia.NetPrint
     DefaultValue(True)> _
     Public Property UseExDialog() As Boolean
       Get
-        Return Me._printEnabled
+        Return Me._useExDialog
       End Get
       Set(ByVal Value As Boolean)
-        Me._printEnabled = Value
+        Me._useExDialog = Value
       End Set
     End Property
 

@@ -404,10 +404,10 @@ End Enum
     ''' </summary>
     Private Structure FormatRange
         Public DeviceHandle As IntPtr
-        Public DriverHandle As IntPtr
-        Public Margins As NativeRect
-        Public HardMargins As NativeRect
-        Public PaperSize As CharRange
+        Public TargetDeviceHandle As IntPtr
+        Public RenderArea As NativeRect
+        Public PageArea As NativeRect
+        Public CharacterRange As CharRange
     End Structure
 
     ''' <summary>
@@ -473,8 +473,8 @@ End Enum
     End Enum
 
     Private Structure CharRange
-        Public Width As Integer
-        Public Height As Integer
+        Public First As Integer
+        Public Last As Integer
     End Structure
 
 #End Region

@@ -74,7 +74,7 @@ Partial Public Class PrintPreview
             ' The same margins go to the document, the print dialog and page setup, so all three
             ' start alike.
             PrintOptionsDialog.PrinterSettings.DefaultPageSettings.Margins = _pageMargins
-            PrintOptionsDialog.UseEXDialog = _printEnabled
+            PrintOptionsDialog.UseEXDialog = _useExDialog
             PageSetup.PageSettings.Margins = _pageMargins
 
             'Control type??
@@ -82,7 +82,7 @@ Partial Public Class PrintPreview
                 Throw New Exception(AppDialogs.ResourceStrings.LocalString(2587))
             ElseIf GetControlType(oControl) = ControlTypeEnum.ctForm Then
                 ' A form is captured as a bitmap, so it is handled as an image from here on, which
-                ' the cast at 96 relies on.
+                ' the landscape check below relies on.
                 _contentControl = CaptureWindowImage(CType(oControl, Windows.Forms.Form).Handle)
             Else
                 _contentControl = oControl
@@ -110,7 +110,7 @@ Partial Public Class PrintPreview
             End If
 
             'Display control in preview control.
-            _initialized = True
+            _printDialogOpen = True
             If DisplayDialog Then
                 ' The preview offers no page range, unlike printing, which allows some pages.
                 PrintOptionsDialog.AllowCurrentPage = False
@@ -120,7 +120,7 @@ Partial Public Class PrintPreview
                     Return False
                 End If
             End If
-            _initialized = False
+            _printDialogOpen = False
 
             ' The dialog can change printer and paper settings, so pages are counted again before
             ' the preview redraws.
@@ -137,7 +137,7 @@ Partial Public Class PrintPreview
             UpdatePageLabel()
             Return True
         Finally
-            _initialized = False
+            _printDialogOpen = False
         End Try
 
     End Function
@@ -148,7 +148,7 @@ Partial Public Class PrintPreview
 
     <Description("Print document to the printer.")> _
     Public Function DocumentPrint(ByVal oControl As Object) As Boolean
-        ' Printing shows the dialog by default, while the preview at 64 does not.
+        ' Printing shows the dialog by default, while DocumentPreview does not.
         Return DocumentPrint(oControl, True)
     End Function
 
@@ -164,7 +164,7 @@ Partial Public Class PrintPreview
             'Set reset
             Document.DefaultPageSettings.Margins = _pageMargins
             PrintOptionsDialog.PrinterSettings.DefaultPageSettings.Margins = _pageMargins
-            PrintOptionsDialog.UseEXDialog = _printEnabled
+            PrintOptionsDialog.UseEXDialog = _useExDialog
             PageSetup.PageSettings.Margins = _pageMargins
 
             'Control type??
@@ -195,7 +195,7 @@ Partial Public Class PrintPreview
             End If
 
             'Display print dialog box and get user input.
-            _initialized = True
+            _printDialogOpen = True
             If DisplayDialog Then
                 PrintOptionsDialog.AllowCurrentPage = False
                 PrintOptionsDialog.AllowSomePages = True
@@ -204,7 +204,7 @@ Partial Public Class PrintPreview
                     Return False
                 End If
             End If
-            _initialized = False
+            _printDialogOpen = False
 
             'Get From/To pages
             Dim iStartP As Integer = Document.PrinterSettings.FromPage
@@ -246,7 +246,7 @@ Partial Public Class PrintPreview
 
             Return True
         Finally
-            _initialized = False
+            _printDialogOpen = False
         End Try
     End Function
 

@@ -155,14 +155,14 @@ Partial Public Class PrintPreview
     End Sub
 
     Private Sub ShowPrintDialog(sender As Object, e As EventArgs) Handles PrintButton.Click
-        Dim psDefaultBeforeSeup As Hashtable = Nothing
+        Dim psDefaultBeforeSetup As Hashtable = Nothing
         Dim iFromPageBeforePrinting As Integer
         Dim iToPageBeforePrinting As Integer
 
         Try
             ' Snapshot taken before the dialog opens. It is compared after printing to decide
             ' whether the preview must be rebuilt.
-            psDefaultBeforeSeup = CaptureSettings(PrintOptionsDialog.PrinterSettings)
+            psDefaultBeforeSetup = CaptureSettings(PrintOptionsDialog.PrinterSettings)
 
             PrintOptionsDialog.AllowCurrentPage = False
             PrintOptionsDialog.AllowSomePages = True
@@ -206,7 +206,7 @@ Partial Public Class PrintPreview
 
                 ' The preview is rebuilt only when one of the captured settings differs from the
                 ' snapshot.
-                If (PrinterSettingsChanged(psDefaultBeforeSeup, PrintOptionsDialog.PrinterSettings)) Then
+                If (PrinterSettingsChanged(psDefaultBeforeSetup, PrintOptionsDialog.PrinterSettings)) Then
                     ResetPageState()
                     PreviewControl.InvalidatePreview()
                     UpdatePageLabel()
@@ -215,9 +215,9 @@ Partial Public Class PrintPreview
             End If
         Finally
             ' The snapshot is cleared even when the dialog, page count or print throws.
-            If psDefaultBeforeSeup IsNot Nothing Then
-                psDefaultBeforeSeup.Clear()
-                psDefaultBeforeSeup = Nothing
+            If psDefaultBeforeSetup IsNot Nothing Then
+                psDefaultBeforeSetup.Clear()
+                psDefaultBeforeSetup = Nothing
             End If
         End Try
     End Sub
@@ -305,21 +305,21 @@ Partial Public Class PrintPreview
 #Region " Print Page Event and Begin End Print "
 
     Private Sub HandleEndPrint(sender As Object, e As Printing.PrintEventArgs) Handles Document.EndPrint
-        _isDirty = True
+        _printFinished = True
         ' EndPrint reaches the host only for jobs that were not cancelled in HandleBeginPrint.
-        If (Not _initialized) Then
+        If (Not _printDialogOpen) Then
             RaiseEvent EndPrint(e)
         End If
     End Sub
 
     ''' <summary>
-    ''' _isDirty is false while a print runs and set again in HandleEndPrint. When _initialized is
-    ''' set, the whole job is cancelled here.
+    ''' _printFinished is false while a print runs and set again in HandleEndPrint. When
+    ''' _printDialogOpen is set, the whole job is cancelled here.
     ''' </summary>
     Private Sub HandleBeginPrint(sender As Object, e As Printing.PrintEventArgs) Handles Document.BeginPrint
         _beginPrintRaised = True
-        _isDirty = False
-        If (_initialized) Then
+        _printFinished = False
+        If (_printDialogOpen) Then
             e.Cancel = True
         Else
             ' The preview returns to its first page each time a real print begins.
@@ -335,7 +335,7 @@ Partial Public Class PrintPreview
         Dim tpages As Integer = 0
 
         'Cancellazione della stampa
-        If (_initialized) Then
+        If (_printDialogOpen) Then
             e.Cancel = True
             Exit Sub
         End If

@@ -250,37 +250,36 @@ Namespace Brarevia.NetPrint
                 ' length.
                 _characterCount = CType(_contentControl, RichTextBox).Text.Length
                 range = New CharRange
-                ' Width and Height carry the start and end character positions of the range.
-                range.Width = _currentCharPosition
-                range.Height = _characterCount
+                range.First = _currentCharPosition
+                range.Last = _characterCount
                 Dim marginRect As NativeRect
                 marginRect = New NativeRect
                 ' Bounds are in hundredths of an inch and the native structure takes twips: 100
                 ' becomes 100 / 100 * 1440 = 1440.
-                marginRect.Left = CInt(e.MarginBounds.Left / 100.0F * 1440.0F)
-                marginRect.Top = CInt(e.MarginBounds.Top / 100.0F * 1440.0F)
-                marginRect.Right = CInt(e.MarginBounds.Right / 100.0F * 1440.0F)
-                marginRect.Bottom = CInt(e.MarginBounds.Bottom / 100.0F * 1440.0F)
+                marginRect.Left = CInt(e.MarginBounds.Left / 100.0F * TwipsPerInchX)
+                marginRect.Top = CInt(e.MarginBounds.Top / 100.0F * TwipsPerInchY)
+                marginRect.Right = CInt(e.MarginBounds.Right / 100.0F * TwipsPerInchX)
+                marginRect.Bottom = CInt(e.MarginBounds.Bottom / 100.0F * TwipsPerInchY)
                 Dim pageRect As NativeRect
                 pageRect = New NativeRect
-                pageRect.Left = CInt(e.PageBounds.Left / 100.0F * 1440.0F)
-                pageRect.Top = CInt(e.PageBounds.Top / 100.0F * 1440.0F)
-                pageRect.Right = CInt(e.PageBounds.Right / 100.0F * 1440.0F)
-                pageRect.Bottom = CInt(e.PageBounds.Bottom / 100.0F * 1440.0F)
+                pageRect.Left = CInt(e.PageBounds.Left / 100.0F * TwipsPerInchX)
+                pageRect.Top = CInt(e.PageBounds.Top / 100.0F * TwipsPerInchY)
+                pageRect.Right = CInt(e.PageBounds.Right / 100.0F * TwipsPerInchX)
+                pageRect.Bottom = CInt(e.PageBounds.Bottom / 100.0F * TwipsPerInchY)
                 rtbHandle = CType(_contentControl, RichTextBox).Handle
                 rtbRef = New HandleRef(CType(_contentControl, RichTextBox), rtbHandle)
                 hdcRef = New HandleRef(e.Graphics, hdc)
                 fmtRange = New FormatRange
                 ' The same device context fills both handle fields.
                 fmtRange.DeviceHandle = hdc
-                fmtRange.DriverHandle = hdc
-                fmtRange.PaperSize = range
-                fmtRange.Margins = marginRect
-                fmtRange.HardMargins = pageRect
+                fmtRange.TargetDeviceHandle = hdc
+                fmtRange.CharacterRange = range
+                fmtRange.RenderArea = marginRect
+                fmtRange.PageArea = pageRect
                 ' The reply becomes the caller's start position for the next page.
                 charPosition = SendMessage(rtbRef, FormatRangeMessage, 0, fmtRange)
                 If renderPage Then
-                    result = SendMessage(rtbRef, FormatMeasureMessage, 0, fmtRange.Margins)
+                    result = SendMessage(rtbRef, DisplayBandMessage, 0, fmtRange.RenderArea)
                 End If
                 ' Sent after every call, including calls without rendering, and carries no
                 ' structure.

@@ -27,12 +27,12 @@ Partial Public Class PrintPreview
     ''' </summary>
     Private Const TwipsPerInchX As Single = 1440 '1440 twips per inch
     Private Const TwipsPerInchY As Single = 1440 '1440 twips per inch
-    Private Const FormatMeasureMessage As Integer = 1075
+    Private Const DisplayBandMessage As Integer = 1075
     Private Const FormatRangeMessage As Integer = 1081
 #End Region
 
 #Region "Common Declarations"
-	Private _initialized As Boolean = False
+	Private _printDialogOpen As Boolean = False
 	Private _currentCharPosition As Integer = 0
 	Private _columnCount As Integer = 0
 	Private _columnHeaderHeight As Integer = 0
@@ -82,13 +82,13 @@ Partial Public Class PrintPreview
 	Private _pagesAcross As Integer = 1
 	Private _pagesDown As Integer = 1
 	Private _printableWidth As Integer = 0
-	Private _isDirty As Boolean = False
+	Private _printFinished As Boolean = False
 	Private _beginPrintRaised As Boolean = False
 	Private _rowCount As Integer = 0
 	Private _rowOffset As Integer = 0
 	Private _dragStartX As Integer = 0
 	Private _characterCount As Integer = 0
-	Private _printEnabled As Boolean = True
+	Private _useExDialog As Boolean = True
 #End Region
 
     ''' <summary>
