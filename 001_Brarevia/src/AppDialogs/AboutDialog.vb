@@ -32,7 +32,7 @@ Partial Friend Class AboutDialog
             proc.StartInfo.WindowStyle = ProcessWindowStyle.Maximized
             ' UseShellExecute defaults to True here, so a URL or mailto target opens in the
             ' default browser or mail program. Any failure is ignored.
-            Dim started As Boolean = proc.Start()
+            proc.Start()
             Return
         Catch ex As Exception
             Return

@@ -5,7 +5,7 @@ Namespace Brarevia.NetPrint
 Partial Public Class PrintPreview
     Inherits UserControl
 
-#Region " Control de ListView "
+#Region " Column headers "
 
     Private Function GetHeaderBackColor(ByVal columnIndex As Integer) As Color
         Dim logBackColor As Color = SystemColors.ButtonFace
@@ -91,22 +91,22 @@ Partial Public Class PrintPreview
     ''' header gives 0.
     ''' </summary>
     Private Function GetHeaderHeight() As Integer
-        Dim iTextYMargin As Integer = 0
+        Dim iHeaderHeight As Integer = 0
         If TypeOf _contentControl Is DataGrid Then
             Dim grid As DataGrid = CType(_contentControl, DataGrid)
             If grid.ColumnHeadersVisible Then
-                iTextYMargin = CInt(grid.HeaderFont.Height * 1.2)
+                iHeaderHeight = CInt(grid.HeaderFont.Height * 1.2)
             End If
         ElseIf TypeOf _contentControl Is DataGridView Then
             Dim gridView As DataGridView = CType(_contentControl, DataGridView)
             If gridView.ColumnHeadersVisible Then
-                iTextYMargin = gridView.ColumnHeadersHeight
+                iHeaderHeight = gridView.ColumnHeadersHeight
             End If
         ElseIf TypeOf _contentControl Is ListView Then
             Dim list As ListView = CType(_contentControl, ListView)
-            iTextYMargin = CInt(list.Font.Height * 1.2)
+            iHeaderHeight = CInt(list.Font.Height * 1.2)
         End If
-        Return iTextYMargin
+        Return iHeaderHeight
     End Function
 
     Private Function IsHeaderVisible() As Boolean
@@ -170,7 +170,7 @@ Partial Public Class PrintPreview
 
 #End Region
 
-#Region " Control de TreeView "
+#Region " Tree nodes "
 
     Private Function GetTreeIndent() As Integer
         Dim iHorizontalShift As Integer = 0
@@ -187,13 +187,13 @@ Partial Public Class PrintPreview
     ''' Nodes(Count - 1) throws on an empty tree.
     ''' </summary>
     Private Function GetLastNodeOffset() As Integer
-        Dim iExtraPages As Integer = 0
+        Dim iLastNodeOffset As Integer = 0
         If TypeOf _contentControl Is TreeView Then
             Dim tree As TreeView = CType(_contentControl, TreeView)
-            Dim totalPages As Integer = Me.GetRowCount()
-            iExtraPages = totalPages - CountNodeRows(tree.Nodes(tree.Nodes.Count - 1)) + 1
+            Dim totalRows As Integer = Me.GetRowCount()
+            iLastNodeOffset = totalRows - CountNodeRows(tree.Nodes(tree.Nodes.Count - 1)) + 1
         End If
-        Return iExtraPages
+        Return iLastNodeOffset
     End Function
 
     ''' <summary>
@@ -213,7 +213,7 @@ Partial Public Class PrintPreview
 
 #End Region
 
-#Region " Placheo "
+#Region " Page texts, grid lines and rows "
 
     Private Function GetGridLineColor() As Color
         Dim logGridLineColor As Color = SystemColors.ControlText

@@ -320,14 +320,14 @@ Partial Public Class PrintPreview
         Finally
             'Clean-up dangling object references and delete temporary bitmap
             If Not lngMemDC.Equals(System.IntPtr.Zero) Then
-                System.IntPtr.Zero.Equals(DeleteDC(lngMemDC))
+                DeleteDC(lngMemDC)
             End If
             If Not lngDC.Equals(System.IntPtr.Zero) Then
                 ' A DC from GetWindowDC is released, while the memory DC is deleted with DeleteDC.
                 ReleaseDC(bmphWnd, lngDC)
             End If
             If Not lngBmpHnd.Equals(System.IntPtr.Zero) Then
-                System.IntPtr.Zero.Equals(DeleteObject(lngBmpHnd))
+                DeleteObject(lngBmpHnd)
             End If
         End Try
 
