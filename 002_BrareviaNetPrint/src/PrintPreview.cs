@@ -339,13 +339,13 @@ namespace Brarevia.NetPrint
         [Description("Print document to preview window.")]
         public bool DocumentPreview(object oControl)
         {
-            return DocumentPreview(RuntimeHelpers.GetObjectValue(oControl), false);
+            return DocumentPreview(oControl, false);
         }
 
         [Description("Print document to preview window.")]
         public bool DocumentPreview(object oControl, bool DisplayDialog)
         {
-            ControlTypeEnum TempControlType = ControlType1(RuntimeHelpers.GetObjectValue(oControl));
+            ControlTypeEnum TempControlType = ControlType1(oControl);
             try
             {
                 License.IL();
@@ -363,13 +363,13 @@ namespace Brarevia.NetPrint
                 // A form is printed as a bitmap of its whole window, including the border and
                 // title bar, captured now. Every other supported type is kept as the live object
                 // and is read when pages are drawn.
-                if (ControlType1(RuntimeHelpers.GetObjectValue(oControl)) == ControlTypeEnum.ctForm)
+                if (ControlType1(oControl) == ControlTypeEnum.ctForm)
                 {
                     ControlToPrint = LoadImageFromWindow(((Form)oControl).Handle);
                 }
                 else
                 {
-                    ControlToPrint = RuntimeHelpers.GetObjectValue(oControl);
+                    ControlToPrint = oControl;
                 }
 
                 // Set a binding flag
@@ -432,13 +432,13 @@ namespace Brarevia.NetPrint
         [Description("Print document to the printer.")]
         public bool DocumentPrint(object oControl)
         {
-            return DocumentPrint(RuntimeHelpers.GetObjectValue(oControl), true);
+            return DocumentPrint(oControl, true);
         }
 
         [Description("Print document to the printer.")]
         public bool DocumentPrint(object oControl, bool DisplayDialog)
         {
-            ControlTypeEnum TempControlType = ControlType1(RuntimeHelpers.GetObjectValue(oControl));
+            ControlTypeEnum TempControlType = ControlType1(oControl);
             try
             {
                 License.IL();
@@ -456,7 +456,7 @@ namespace Brarevia.NetPrint
                 }
                 else
                 {
-                    ControlToPrint = RuntimeHelpers.GetObjectValue(oControl);
+                    ControlToPrint = oControl;
                 }
 
                 // Set a binding flag
@@ -568,7 +568,7 @@ namespace Brarevia.NetPrint
                 // called. A bitmap can be deleted only after it is no longer selected into a DC.
                 oldBitmap = SelectObject(memDC, hBitmap);
                 BitBlt(memDC, 0, 0, Width, Height, hDC, 0, 0, SRCCOPY);
-                IntPtr h = SelectObject(memDC, oldBitmap);
+                SelectObject(memDC, oldBitmap);
                 // Image.FromHbitmap makes a managed image from the bitmap, and the finally block
                 // then deletes the GDI bitmap.
                 return Image.FromHbitmap(hBitmap);
@@ -585,7 +585,7 @@ namespace Brarevia.NetPrint
                 }
                 if (!(IntPtr.Zero.Equals(hBitmap)))
                 {
-                    int ret = DeleteObject(hBitmap);
+                    DeleteObject(hBitmap);
                 }
             }
         }
