@@ -13,7 +13,7 @@ Partial Public Class PrintPreview
     ''' collections, which throw when out of range. The result is an empty string for null values, a
     ''' DataGrid DBNull without a table style, a missing tree node or an unsupported control.
     ''' </summary>
-    Private Function GetCellText2(ByVal iRow As Integer, ByVal iColumn As Integer) As String
+    Private Function GetCellValueText(ByVal iRow As Integer, ByVal iColumn As Integer) As String
         Dim strBuffer As String = ""
 
         If TypeOf _contentControl Is DataGrid Then

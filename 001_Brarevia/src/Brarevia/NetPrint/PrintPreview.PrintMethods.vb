@@ -280,7 +280,7 @@ Namespace Brarevia.NetPrint
             ep = Nothing
 
             ' Starts at 0 on every call; only the value after PrintRichTextPage matters.
-            Dim _currentPrintAreaPage As Integer = 0
+            Dim nextCharPosition As Integer = 0
 
             Try
                 ' ****
@@ -432,11 +432,11 @@ Namespace Brarevia.NetPrint
                 ' ****
                 ep = New System.Drawing.Printing.PrintPageEventArgs(e.Graphics, pageImageRectangle, Me.Document.DefaultPageSettings.Bounds, Me.Document.DefaultPageSettings)
 
-                PrintRichTextPage(ep, True, _currentPrintAreaPage)
+                PrintRichTextPage(ep, True, nextCharPosition)
 
                 ' The value is kept in _currentCharPosition for the next page; ResetPageState sets
                 ' it back to 0 before a new run.
-                _currentCharPosition = _currentPrintAreaPage
+                _currentCharPosition = nextCharPosition
             Finally
                 ' ****
                 ' Cleanup
