@@ -254,8 +254,8 @@ Partial Public Class PrintPreview
     End Function
 
     ''' <summary>
-    ''' For example, "Page %page% of %total%" with 3 and 10 gives "Page 3 of 10". _pageNumberText must
-    ''' not be Nothing.
+    ''' For example, "Page %page% of %total%" with 3 and 10 gives "Page 3 of 10". _pageNumberText
+    ''' must not be Nothing.
     ''' </summary>
     Private Function ResolvePageText(ByVal pageNumber As Integer, ByVal totalPages As Integer) As String
         Dim sPageText As String = _pageNumberText
